@@ -5,8 +5,6 @@ Imports System.IO
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Const SPINE_WIDTH_MM As Single = 15.0F
-
     Private Sub InitializeLayerMenu()
         mnuFront = New ToolStripMenuItem("Bring to Front")
         mnuForward = New ToolStripMenuItem("Bring Forward")

@@ -3,7 +3,6 @@ Imports System.Drawing.Drawing2D
 Partial Public Class Form1
     Inherits Form
 
-    Private Const SPINE_WIDTH_MM As Single = 15.0F
 
 
     Private Sub DrawSingleTextItem(g As Graphics, item As CoverTextItem, bounds As RectangleF, isPrinting As Boolean)

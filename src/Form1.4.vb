@@ -5,11 +5,8 @@ Partial Public Class Form1
     Inherits Form
 
 
-    Private Const SPINE_WIDTH_MM As Single = 15.0F
 
     ' For holding extra items
-
-    Private Property cmsLayerMenu As ContextMenuStrip
 
     ''' <summary>
     ''' Middle button pans, right button selects the item under the pointer and opens the layer

@@ -4,8 +4,6 @@ Imports System.Drawing.Printing
 Partial Public Class Form1
     Inherits Form
 
-    Private Const TOTAL_WIDTH_MM As Single = 273.0F
-    Private Const SPINE_WIDTH_MM As Single = 15.0F
 
     ''' <summary>
     ''' Draws corner crop marks outside bounds and dashed fold marks above and below the spine.

@@ -356,7 +356,7 @@ Public Class TextPropertiesForm
             ' Adjust rectangle to align the inside edge with the panel
             Dim adjustedRect = New RectangleF(borderWidth / 2, borderWidth / 2, Me.ClientSize.Width - borderWidth, Me.ClientSize.Height - borderWidth)
             e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
-            e.Graphics.DrawRectangle(pen, adjustedRect)
+            e.Graphics.DrawRectangle(pen, adjustedRect.X, adjustedRect.Y, adjustedRect.Width, adjustedRect.Height)
         End Using
     End Sub
 
