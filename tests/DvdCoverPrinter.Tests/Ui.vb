@@ -29,6 +29,70 @@ Friend Module Ui
         Return target.GetType().GetField(name, Flags).GetValue(target)
     End Function
 
+    Function Items(main As Form1) As List(Of CoverItem)
+        Return CType(Field(main, "coverItems"), List(Of CoverItem))
+    End Function
+
+    ''' <summary>Writes a PNG of one colour, for the program to load.</summary>
+    Function ImageFile(colour As Color, Optional width As Integer = 40, Optional height As Integer = 40, Optional name As String = "art.png") As String
+        Dim file = TempFile(name)
+        Using bmp As New Bitmap(width, height), g = Graphics.FromImage(bmp)
+            g.Clear(colour)
+            bmp.Save(file, Imaging.ImageFormat.Png)
+        End Using
+        Return file
+    End Function
+
+    ''' <summary>What the canvas shows now.</summary>
+    Function Render(main As Form1) As Bitmap
+        Dim canvas = main.picCanvas
+        Dim bmp As New Bitmap(canvas.Width, canvas.Height)
+        canvas.DrawToBitmap(bmp, New Rectangle(0, 0, canvas.Width, canvas.Height))
+        Return bmp
+    End Function
+
+    ''' <summary>The smallest rectangle around the pixels of the area that pass the test.</summary>
+    Function Bounds(shown As Bitmap, test As Func(Of Color, Boolean), Optional area As Rectangle = Nothing) As Rectangle
+        If area.IsEmpty Then area = New Rectangle(Point.Empty, shown.Size)
+        Dim hits = From x In Enumerable.Range(area.X, area.Width) From y In Enumerable.Range(area.Y, area.Height)
+                   Where test(shown.GetPixel(x, y)) Select New Point(x, y)
+        If Not hits.Any() Then Return Rectangle.Empty
+        Return Rectangle.FromLTRB(hits.Min(Function(p) p.X), hits.Min(Function(p) p.Y), hits.Max(Function(p) p.X) + 1, hits.Max(Function(p) p.Y) + 1)
+    End Function
+
+    Function Centre(r As RectangleF) As Point
+        Return Point.Round(New PointF(r.X + r.Width / 2, r.Y + r.Height / 2))
+    End Function
+
+    ''' <summary>The whole cover on the canvas, as the last paint laid it out.</summary>
+    Function Cover(main As Form1) As RectangleF
+        Render(main).Dispose()
+        Dim first = CType(Field(main, "currentBackRect"), RectangleF)
+        If first.Width = 0 Then first = CType(Field(main, "currentFrontRect"), RectangleF)
+        Dim spine = CType(Field(main, "currentSpineRect"), RectangleF)
+        If spine.Width > 0 AndAlso spine.X < first.X Then first = spine
+        Dim last = CType(Field(main, "currentFrontRect"), RectangleF)
+        Return RectangleF.FromLTRB(first.Left, first.Top, last.Right, last.Bottom)
+    End Function
+
+    ''' <summary>The canvas point at a fraction of the cover's width and height.</summary>
+    Function At(main As Form1, relX As Single, relY As Single) As Point
+        Dim c = Cover(main)
+        Return Point.Round(New PointF(c.X + c.Width * relX, c.Y + c.Height * relY))
+    End Function
+
+    ''' <summary>The canvas area between two fractions of the cover.</summary>
+    Function Area(main As Form1, left As Single, top As Single, right As Single, bottom As Single) As Rectangle
+        Dim a = At(main, left, top), b = At(main, right, bottom)
+        Return Rectangle.FromLTRB(a.X, a.Y, b.X, b.Y)
+    End Function
+
+    ''' <summary>Raises a mouse event (Down, Move, Up, Wheel, DoubleClick) on the control.</summary>
+    Sub Mouse(target As Control, kind As String, button As MouseButtons, p As Point, Optional delta As Integer = 0)
+        Dim args As New MouseEventArgs(button, If(kind = "MouseDoubleClick", 2, 1), p.X, p.Y, delta)
+        GetType(Control).GetMethod("On" & kind, Flags).Invoke(target, {args})
+    End Sub
+
     ''' <summary>
     ''' Answers the modal forms that open next, each with the next handler, from a timer that the
     ''' dialog's own message loop runs.

@@ -1,0 +1,134 @@
+''' <summary>Text, fancy text, images, logos and background shapes placed on the cover.</summary>
+Public Class ItemTests
+
+    Private Shared Function Dark(c As Color) As Boolean
+        Return c.GetBrightness() < 0.3
+    End Function
+
+    <Fact>
+    Sub AddTextPlacesTextThatTheRichEditorRewritesOnOkOnly()
+        Using main = StartMain()
+            main.btnAddText.PerformClick()
+            Dim item = CType(Items(main).Single(), CoverTextItem)
+            Dim inside = Area(main, 0.11, 0.11, 0.89, 0.69)
+            Dim plain = Bounds(Render(main), AddressOf Dark, inside)
+            Answer(Sub(dlg)
+                       Dim box = Controls(dlg).OfType(Of RichTextBox)().Single()
+                       box.Text = "Hello"
+                       box.SelectAll()
+                       Press(dlg, "B")
+                       Press(dlg, "OK")
+                   End Sub)
+            Mouse(main.picCanvas, "MouseDoubleClick", MouseButtons.Left, At(main, 0.5, 0.4))
+            Assert.Equal("Hello", item.Text)
+            Assert.Contains("\b", item.RtfText)
+            ' The rich text replaces the two plain lines with one shorter word.
+            Dim rich = Bounds(Render(main), AddressOf Dark, inside)
+            Assert.False(rich.IsEmpty)
+            Assert.True(rich.Width < plain.Width AndAlso rich.Height < plain.Height)
+            Answer(Sub(dlg)
+                       Controls(dlg).OfType(Of RichTextBox)().Single().Text = "Changed"
+                       Press(dlg, "Cancel")
+                   End Sub)
+            Mouse(main.picCanvas, "MouseDoubleClick", MouseButtons.Left, At(main, 0.5, 0.4))
+            Assert.Equal("Hello", item.Text)
+        End Using
+    End Sub
+
+    Private Shared Function Reddish(c As Color) As Boolean
+        Return c.R > 200 AndAlso c.B < 80 AndAlso c.G < 200
+    End Function
+
+    <Fact>
+    Sub FancyTextAddsGradientOutlinedTextThatADoubleClickEdits()
+        Using main = StartMain()
+            Answer(Sub(dlg)
+                       CType(dlg, TextPropertiesForm).txtContent.Text = "FANCY"
+                       Press(dlg, "OK")
+                   End Sub)
+            main.tsBtnFancyText.PerformClick()
+            Dim item = CType(Items(main).Single(), CoverTextItem)
+            Assert.True(item.UseGradient AndAlso item.UseOutline)
+            Dim letters = Bounds(Render(main), AddressOf Reddish, Area(main, 0.25, 0.25, 0.75, 0.4))
+            Assert.False(letters.IsEmpty)
+            Dim seen As String = Nothing
+            Answer(Sub(dlg)
+                       Dim form = CType(dlg, TextPropertiesForm)
+                       seen = form.txtContent.Text
+                       form.txtContent.Text = "EDITED"
+                       Press(dlg, "OK")
+                   End Sub)
+            Mouse(main.picCanvas, "MouseDoubleClick", MouseButtons.Left, Centre(letters))
+            Assert.Equal("FANCY", seen)
+            Assert.Equal("EDITED", item.Text)
+            Assert.True(item.UseGradient AndAlso item.UseOutline)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub AddImagePlacesThePictureCentredKeepingItsShape()
+        Using main = StartMain()
+            Answer(ChooseFile(ImageFile(Color.Lime, 200, 100)))
+            main.tsImage.PerformClick()
+            Dim picture = Bounds(Render(main), Function(c) c.ToArgb() = Color.Lime.ToArgb())
+            Dim middle = At(main, 0.5, 0.5)
+            Assert.InRange(Centre(picture).X, middle.X - 2, middle.X + 2)
+            Assert.InRange(Centre(picture).Y, middle.Y - 2, middle.Y + 2)
+            Assert.Equal(2.0, picture.Width / picture.Height, 1)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub PresetLogosBesideTheProgramAreAddedNearTheBottomLeft()
+        Dim logos = Path.Combine(Application.StartupPath, "logos")
+        Directory.CreateDirectory(logos)
+        File.Copy(ImageFile(Color.Magenta, 30, 30), Path.Combine(logos, "star.png"), True)
+        File.WriteAllText(Path.Combine(logos, "notes.txt"), "not a logo")
+        Try
+            Using main = StartMain()
+                Dim entry = main.ddbLogos.DropDownItems.Cast(Of ToolStripItem)().Single()
+                Assert.Equal("star", entry.Text)
+                Assert.NotNull(entry.Image)
+                entry.PerformClick()
+                Dim logo = Bounds(Render(main), Function(c) c.ToArgb() = Color.Magenta.ToArgb())
+                Dim corner = At(main, 0.05, 0.85)
+                Assert.InRange(logo.Left, corner.X - 2, corner.X + 2)
+                Assert.InRange(logo.Bottom, corner.Y - 2, corner.Y + 2)
+            End Using
+        Finally
+            Directory.Delete(logos, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub BackgroundShapeLiesUnderImagesAndADoubleClickEditsIt()
+        Using main = StartMain()
+            Answer(ChooseFile(ImageFile(Color.Lime, 200, 100)))
+            main.btnAddImage.PerformClick()
+            Answer(AddressOf Ok)
+            main.btnBackground.PerformClick()
+            Dim shape = CType(Items(main).Last(), CoverShapeItem)
+            Dim shown = Render(main)
+            Dim middle = At(main, 0.5, 0.5)
+            Assert.Equal(Color.Lime.ToArgb(), shown.GetPixel(middle.X, middle.Y).ToArgb())
+            Dim edge = At(main, 0.32, 0.42)
+            ' The gradient starts light grey at the top of the shape.
+            Assert.InRange(shown.GetPixel(edge.X, edge.Y).R, 205, 235)
+            Dim preview As Color
+            Answer(Sub(dlg)
+                       Dim form = CType(dlg, ShapePropertiesForm)
+                       form.nudCornerRadius.Value = 40
+                       form.nudBorderWidth.Value = 5
+                       Using bmp As New Bitmap(form.picPreview.Width, form.picPreview.Height)
+                           form.picPreview.DrawToBitmap(bmp, New Rectangle(Point.Empty, bmp.Size))
+                           preview = bmp.GetPixel(bmp.Width \ 2, 20)
+                       End Using
+                       Press(dlg, "OK")
+                   End Sub)
+            Mouse(main.picCanvas, "MouseDoubleClick", MouseButtons.Left, At(main, 0.35, 0.47))
+            Assert.InRange(preview.R, 205, 235)
+            Assert.Equal(40, shape.CornerRadius)
+            Assert.Equal(5.0F, shape.BorderWidth)
+        End Using
+    End Sub
+End Class
