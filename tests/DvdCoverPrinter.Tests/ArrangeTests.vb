@@ -73,6 +73,30 @@ Public Class ArrangeTests
     End Sub
 
     <Fact>
+    Sub ShiftTurnsInStepsOf15Degrees()
+        Using main = StartMain()
+            Dim item = AddPicture(main, Color.Lime)
+            main.Activate()
+            Dim key = Sub(action As String)
+                          ' A real key event through the X server, so the program reads the modifier as it does for a user.
+                          Process.Start("xdotool", action & " shift").WaitForExit()
+                          Dim waited = Stopwatch.StartNew()
+                          While waited.ElapsedMilliseconds < 300
+                              Application.DoEvents()
+                          End While
+                      End Sub
+            key("keydown")
+            Try
+                Assert.Equal(Keys.Shift, Control.ModifierKeys)
+                Rotate(main, item, 37)
+            Finally
+                key("keyup")
+            End Try
+            Assert.Equal(30.0F, item.RotationAngle)
+        End Using
+    End Sub
+
+    <Fact>
     Sub ClicksHitARotatedItemWhereItIsDrawn()
         Using main = StartMain()
             Dim item = AddPicture(main, Color.Lime)
@@ -133,6 +157,50 @@ Public Class ArrangeTests
             menu.Close()
             Assert.False(enabled("Bring to Front") OrElse enabled("Bring Forward") OrElse enabled("Send Backward") OrElse enabled("Send to Back"))
             Assert.True(enabled("Copy") AndAlso enabled("Delete"))
+        End Using
+    End Sub
+
+    ''' <summary>The cover's black border as the canvas shows it, right of and below the rulers.</summary>
+    Private Shared Function Border(main As Form1) As Rectangle
+        Dim canvas = main.picCanvas.ClientSize
+        Return Bounds(Render(main), Function(c) c.GetBrightness() < 0.2, Rectangle.FromLTRB(26, 26, canvas.Width, canvas.Height))
+    End Function
+
+    <Fact>
+    Sub WheelZoomsAboutThePointerMiddleButtonPansAndDoubleClickResets()
+        Using main = StartMain()
+            Dim canvas = main.picCanvas
+            Dim original = Border(main)
+            Mouse(canvas, "MouseDown", MouseButtons.Middle, New Point(100, 100))
+            Mouse(canvas, "MouseMove", MouseButtons.Middle, New Point(130, 110))
+            Mouse(canvas, "MouseUp", MouseButtons.Middle, New Point(130, 110))
+            Dim panned = Border(main)
+            Assert.Equal(New Point(original.Right + 30, original.Bottom + 10), New Point(panned.Right, panned.Bottom))
+            Dim pointer As New Point(300, 200)
+            Dim under = main.GetUnzoomedMousePoint(pointer)
+            Mouse(canvas, "MouseWheel", MouseButtons.None, pointer, 120)
+            Assert.Equal(1.15F, CSng(Field(main, "zoomFactor")), 3)
+            Assert.Equal(under.X, main.GetUnzoomedMousePoint(pointer).X, 2)
+            Assert.Equal(under.Y, main.GetUnzoomedMousePoint(pointer).Y, 2)
+            Mouse(canvas, "MouseDoubleClick", MouseButtons.Left, New Point(40, 40))
+            Assert.Equal(original, Border(main))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub ZoomStaysBetweenHalfAndFourTimes()
+        Using main = StartMain()
+            Dim pointer As New Point(300, 200)
+            For i = 1 To 15
+                Mouse(main.picCanvas, "MouseWheel", MouseButtons.None, pointer, 120)
+            Next
+            Assert.Equal(4.0F, CSng(Field(main, "zoomFactor")))
+            For i = 1 To 20
+                Mouse(main.picCanvas, "MouseWheel", MouseButtons.None, pointer, -120)
+            Next
+            Assert.Equal(0.5F, CSng(Field(main, "zoomFactor")))
+            ' Zoomed out, the cover shrinks towards the canvas origin, as the pan is dropped.
+            Assert.Equal(PointF.Empty, CType(Field(main, "panOffset"), PointF))
         End Using
     End Sub
 End Class
