@@ -1,0 +1,71 @@
+''' <summary>Reset, and the borderless window's own buttons and title bar.</summary>
+Public Class WindowTests
+
+    <Fact>
+    Sub ResetAsksThenClearsOnYesAndKeepsOnNo()
+        Using main = StartMain()
+            Answer(ChooseFile(ImageFile(Color.Red)))
+            main.btnLoadBack.PerformClick()
+            main.btnAddText.PerformClick()
+            Dim back = At(main, 0.25, 0.9)
+            Answer(Sub(box) Press(box, "No"))
+            main.btnReset.PerformClick()
+            Assert.Single(Items(main))
+            Assert.Equal(Color.Red.ToArgb(), Render(main).GetPixel(back.X, back.Y).ToArgb())
+            Answer(Sub(box) Press(box, "Yes"))
+            main.btnReset.PerformClick()
+            Assert.Empty(Items(main))
+            Assert.Equal(Color.White.ToArgb(), Render(main).GetPixel(back.X, back.Y).ToArgb())
+        End Using
+    End Sub
+
+    ''' <summary>Lets the window manager carry out what the window asked of it.</summary>
+    Private Shared Sub Settle()
+        Dim waited = Stopwatch.StartNew()
+        While waited.ElapsedMilliseconds < 500
+            Application.DoEvents()
+        End While
+    End Sub
+
+    <Fact>
+    Sub TitleBarMovesTheWindowAndSnapsItToTheTop()
+        Using main = StartMain()
+            Dim start = main.Location
+            Cursor.Position = start + New Size(300, 20)
+            Mouse(main.pnlTitleBar, "MouseDown", MouseButtons.Left, New Point(300, 20))
+            Cursor.Position = start + New Size(340, 50)
+            Mouse(main.lblFormTitle, "MouseMove", MouseButtons.Left, New Point(10, 10))
+            Settle()
+            Assert.Equal(start + New Size(40, 30), main.Location)
+            Dim screen = Windows.Forms.Screen.GetWorkingArea(main)
+            Cursor.Position = New Point(400, screen.Top + 2)
+            Mouse(main.pnlTitleBar, "MouseUp", MouseButtons.Left, New Point(300, 20))
+            Settle()
+            Assert.Equal(screen, main.Bounds)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub TitleBarDoubleClickMaximises()
+        Using main = StartMain()
+            GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(main.pnlTitleBar, {EventArgs.Empty})
+            Settle()
+            Assert.Equal(Windows.Forms.Screen.GetWorkingArea(main), main.Bounds)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub WindowButtonsMaximiseMinimiseAndClose()
+        Using main = StartMain()
+            main.btnMaximize.PerformClick()
+            Settle()
+            Assert.Equal(Windows.Forms.Screen.GetWorkingArea(main), main.Bounds)
+            Assert.Equal("🗗", main.btnMaximize.Text)
+            main.btnMinimize.PerformClick()
+            Settle()
+            Assert.Equal(FormWindowState.Minimized, main.WindowState)
+            main.btnClose.PerformClick()
+            Assert.True(main.IsDisposed)
+        End Using
+    End Sub
+End Class
