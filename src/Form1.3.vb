@@ -126,9 +126,10 @@ Partial Public Class Form1
                             End Using
                         End If
 
-                        If item.UseGradient Then
+                        If item.UseGradient AndAlso finalDrawRect.Width > 0 AndAlso finalDrawRect.Height > 0 Then
                             ' The gradient spans the tight glyph bounds, so the two colours meet
                             ' the top and bottom of the actual letters rather than the item box.
+                            ' Blank text has no glyph bounds, and the brush cannot take them.
                             Using brush As New LinearGradientBrush(finalDrawRect, item.Color, item.GradientColor2, LinearGradientMode.Vertical)
                                 g.FillPath(brush, path)
                             End Using

@@ -17,11 +17,15 @@ Public Class ItemTests
                        box.Text = "Hello"
                        box.SelectAll()
                        Press(dlg, "B")
+                       Press(dlg, "I")
+                       Press(dlg, "U")
                        Press(dlg, "OK")
                    End Sub)
             Mouse(main.picCanvas, "MouseDoubleClick", MouseButtons.Left, At(main, 0.5, 0.4))
             Assert.Equal("Hello", item.Text)
             Assert.Contains("\b", item.RtfText)
+            Assert.Contains("\i", item.RtfText)
+            Assert.Contains("\ul", item.RtfText)
             ' The rich text replaces the two plain lines with one shorter word.
             Dim rich = Bounds(Render(main), AddressOf Dark, inside)
             Assert.False(rich.IsEmpty)
