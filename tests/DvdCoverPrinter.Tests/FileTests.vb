@@ -28,13 +28,10 @@ Public Class FileTests
             main.btnSave.PerformClick()
         End Using
         Using main = StartMain()
-            Dim message As String = Nothing
-            Answer(ChooseFile(project), Sub(box)
-                                            message = box.Text
-                                            Ok(box)
-                                        End Sub)
+            Dim titles As New List(Of String)
+            Answer(ChooseFile(project), OkNoting(titles))
             main.btnOpen.PerformClick()
-            Assert.Equal("Openen", message)
+            Assert.Equal({"Openen"}, titles)
             Assert.Equal(2, main.cmbCoverType.SelectedIndex)
             Dim text = Items(main).OfType(Of CoverTextItem)().Single()
             Assert.Equal("TITLE", text.Text)
@@ -138,13 +135,10 @@ Public Class FileTests
         Using main = StartMain()
             Dim broken = TempFile("broken.png")
             File.WriteAllText(broken, "not an image")
-            Dim message As String = Nothing
-            Answer(ChooseFile(broken), Sub(box)
-                                           message = box.Text
-                                           Ok(box)
-                                       End Sub)
+            Dim titles As New List(Of String)
+            Answer(ChooseFile(broken), OkNoting(titles))
             main.btnAddImage.PerformClick()
-            Assert.Equal("Error", message)
+            Assert.Equal({"Error"}, titles)
             Assert.Empty(Items(main))
         End Using
     End Sub
@@ -152,10 +146,7 @@ Public Class FileTests
     <Fact>
     Sub BlankFancyTextIsStillAddedAndDrawn()
         Using main = StartMain()
-            Answer(Sub(dlg)
-                       CType(dlg, TextPropertiesForm).txtContent.Text = ""
-                       Press(dlg, "OK")
-                   End Sub)
+            Answer(FancyText(""))
             main.tsBtnFancyText.PerformClick()
             Assert.Equal("", CType(Items(main).Single(), CoverTextItem).Text)
             Render(main).Dispose()

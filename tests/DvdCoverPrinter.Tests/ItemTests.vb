@@ -46,10 +46,7 @@ Public Class ItemTests
     <Fact>
     Sub FancyTextAddsGradientOutlinedTextThatADoubleClickEdits()
         Using main = StartMain()
-            Answer(Sub(dlg)
-                       CType(dlg, TextPropertiesForm).txtContent.Text = "FANCY"
-                       Press(dlg, "OK")
-                   End Sub)
+            Answer(FancyText("FANCY"))
             main.tsBtnFancyText.PerformClick()
             Dim item = CType(Items(main).Single(), CoverTextItem)
             Assert.True(item.UseGradient AndAlso item.UseOutline)

@@ -8,13 +8,10 @@ Public Class PrintTests
         Using main = StartMain()
             main.btnAddText.PerformClick()
             Dim target = TempFile("cover.pdf")
-            Dim message As String = Nothing
-            Answer(ChooseFile(target), Sub(box)
-                                           message = box.Text
-                                           Ok(box)
-                                       End Sub)
+            Dim titles As New List(Of String)
+            Answer(ChooseFile(target), OkNoting(titles))
             main.btnSavePdf.PerformClick()
-            Assert.Equal("Export", message)
+            Assert.Equal({"Export"}, titles)
             Dim printed = File.ReadAllText(target)
             Assert.StartsWith("%!PS", printed)
             Assert.Contains("showpage", printed)

@@ -130,6 +130,22 @@ Friend Module Ui
         Press(dlg, "OK")
     End Sub
 
+    ''' <summary>Confirms a message box and keeps its title.</summary>
+    Function OkNoting(titles As List(Of String)) As Action(Of Form)
+        Return Sub(box)
+                   titles.Add(box.Text)
+                   Ok(box)
+               End Sub
+    End Function
+
+    ''' <summary>Types the text into the fancy text form and confirms it.</summary>
+    Function FancyText(text As String) As Action(Of Form)
+        Return Sub(dlg)
+                   CType(dlg, TextPropertiesForm).txtContent.Text = text
+                   Press(dlg, "OK")
+               End Sub
+    End Function
+
     Function Controls(root As Control) As IEnumerable(Of Control)
         Return root.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Controls(c)))
     End Function
