@@ -152,6 +152,10 @@ Partial Public Class Form1
                 imgSpine.Dispose()
                 imgSpine = Nothing
             End If
+            backImagePath = ""
+            spineImagePath = ""
+            frontImagePath = ""
+            fullCoverImagePath = ""
 
             For Each img In extraImages
                 If img.Image IsNot Nothing Then img.Image.Dispose()

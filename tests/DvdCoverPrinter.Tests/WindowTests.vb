@@ -16,6 +16,11 @@ Public Class WindowTests
             main.btnReset.PerformClick()
             Assert.Empty(Items(main))
             Assert.Equal(Color.White.ToArgb(), Render(main).GetPixel(back.X, back.Y).ToArgb())
+            ' A project saved after the reset holds none of the cleared artwork.
+            Dim project = TempFile("reset.json")
+            Answer(ChooseFile(project), AddressOf Ok)
+            main.btnSave.PerformClick()
+            Assert.Contains("""BackImagePath"": """"", File.ReadAllText(project))
         End Using
     End Sub
 
