@@ -132,4 +132,25 @@ Public Class ItemTests
             Assert.Equal(5.0F, shape.BorderWidth)
         End Using
     End Sub
+
+    <Fact>
+    Sub ShapePipettePicksTheColourUnderThePointer()
+        Using main = StartMain()
+            Answer(ChooseFile(ImageFile(Color.Red)))
+            main.btnLoadBack.PerformClick()
+            Dim red = main.picCanvas.PointToScreen(Centre(CType(Field(main, "currentBackRect"), RectangleF)))
+            Answer(Sub(dlg)
+                       Dim pipette = CType(dlg, ShapePropertiesForm).btnFillPipet
+                       GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(pipette, {EventArgs.Empty})
+                       Press(dlg, "OK")
+                   End Sub, Sub(overlay)
+                                Cursor.Position = red
+                                Mouse(overlay, "MouseDown", MouseButtons.Left, overlay.PointToClient(red))
+                            End Sub)
+            main.btnBackground.PerformClick()
+            ' The nearly clear overlay that takes the click darkens the red a little.
+            Dim fill = CType(Items(main).Single(), CoverShapeItem).FillColor
+            Assert.True(fill.R > 200 AndAlso fill.G < 30 AndAlso fill.B < 30, fill.ToString())
+        End Using
+    End Sub
 End Class

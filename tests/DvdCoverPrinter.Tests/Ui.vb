@@ -95,19 +95,18 @@ Friend Module Ui
 
     ''' <summary>
     ''' Answers the modal forms that open next, each with the next handler, from a timer that the
-    ''' dialog's own message loop runs.
+    ''' dialog's own message loop runs. A timer does not tick again while its handler runs, so the
+    ''' later handlers get a timer of their own before this one runs.
     ''' </summary>
     Sub Answer(ParamArray handlers As Action(Of Form)())
         Dim handled = Application.OpenForms.Cast(Of Form)().ToList()
-        Dim pending As New Queue(Of Action(Of Form))(handlers)
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                Dim dlg = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso Not handled.Contains(f))
                                If dlg Is Nothing Then Return
-                               handled.Add(dlg)
-                               Dim handler = pending.Dequeue()
-                               If pending.Count = 0 Then t.Stop()
-                               handler(dlg)
+                               t.Stop()
+                               If handlers.Length > 1 Then Answer(handlers.Skip(1).ToArray())
+                               handlers(0)(dlg)
                            End Sub
         t.Start()
     End Sub
