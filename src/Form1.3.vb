@@ -4,7 +4,6 @@ Partial Public Class Form1
     Inherits Form
 
 
-
     Private Sub DrawSingleTextItem(g As Graphics, item As CoverTextItem, bounds As RectangleF, isPrinting As Boolean)
         If item Is Nothing Then
             Return

@@ -5,7 +5,6 @@ Partial Public Class Form1
     Inherits Form
 
 
-
     ' For holding extra items
 
     ''' <summary>

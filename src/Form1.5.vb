@@ -4,7 +4,6 @@ Imports System.Drawing.Printing
 Partial Public Class Form1
     Inherits Form
 
-
     ''' <summary>
     ''' Draws corner crop marks outside bounds and dashed fold marks above and below the spine.
     ''' Every mark stops whiteSpace short of the trim edge so none of them lands on the cover

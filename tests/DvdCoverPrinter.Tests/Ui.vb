@@ -54,9 +54,9 @@ Friend Module Ui
     ''' <summary>The smallest rectangle around the pixels of the area that pass the test.</summary>
     Function Bounds(shown As Bitmap, test As Func(Of Color, Boolean), Optional area As Rectangle = Nothing) As Rectangle
         If area.IsEmpty Then area = New Rectangle(Point.Empty, shown.Size)
-        Dim hits = From x In Enumerable.Range(area.X, area.Width) From y In Enumerable.Range(area.Y, area.Height)
-                   Where test(shown.GetPixel(x, y)) Select New Point(x, y)
-        If Not hits.Any() Then Return Rectangle.Empty
+        Dim hits = (From x In Enumerable.Range(area.X, area.Width) From y In Enumerable.Range(area.Y, area.Height)
+                    Where test(shown.GetPixel(x, y)) Select New Point(x, y)).ToList()
+        If hits.Count = 0 Then Return Rectangle.Empty
         Return Rectangle.FromLTRB(hits.Min(Function(p) p.X), hits.Min(Function(p) p.Y), hits.Max(Function(p) p.X) + 1, hits.Max(Function(p) p.Y) + 1)
     End Function
 
