@@ -52,7 +52,7 @@ Public Class ArrangeTests
             Assert.Equal(90.0F, item.RotationAngle)
             Dim turned = Shows(main, Color.Lime)
             Assert.Equal(0.5, turned.Width / turned.Height, 1)
-            GetType(Form1).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(main, {New KeyEventArgs(Keys.Delete)})
+            Raise(main, "KeyDown", New KeyEventArgs(Keys.Delete))
             Assert.Empty(Items(main))
             Assert.True(Shows(main, Color.Lime).IsEmpty)
         End Using
@@ -80,10 +80,7 @@ Public Class ArrangeTests
             Dim key = Sub(action As String)
                           ' A real key event through the X server, so the program reads the modifier as it does for a user.
                           Process.Start("xdotool", action & " shift").WaitForExit()
-                          Dim waited = Stopwatch.StartNew()
-                          While waited.ElapsedMilliseconds < 300
-                              Application.DoEvents()
-                          End While
+                          Settle(300)
                       End Sub
             key("keydown")
             Try

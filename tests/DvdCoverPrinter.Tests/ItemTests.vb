@@ -141,7 +141,7 @@ Public Class ItemTests
             Dim red = main.picCanvas.PointToScreen(Centre(CType(Field(main, "currentBackRect"), RectangleF)))
             Answer(Sub(dlg)
                        Dim pipette = CType(dlg, ShapePropertiesForm).btnFillPipet
-                       GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(pipette, {EventArgs.Empty})
+                       Raise(pipette, "Click", EventArgs.Empty)
                        Press(dlg, "OK")
                    End Sub, Sub(overlay)
                                 Cursor.Position = red

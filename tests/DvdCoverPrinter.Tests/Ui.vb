@@ -87,10 +87,22 @@ Friend Module Ui
         Return Rectangle.FromLTRB(a.X, a.Y, b.X, b.Y)
     End Function
 
+    ''' <summary>Raises the control's event through its own On method, as the windowing system does.</summary>
+    Sub Raise(target As Control, kind As String, args As EventArgs)
+        GetType(Control).GetMethod("On" & kind, Flags).Invoke(target, {args})
+    End Sub
+
     ''' <summary>Raises a mouse event (Down, Move, Up, Wheel, DoubleClick) on the control.</summary>
     Sub Mouse(target As Control, kind As String, button As MouseButtons, p As Point, Optional delta As Integer = 0)
-        Dim args As New MouseEventArgs(button, If(kind = "MouseDoubleClick", 2, 1), p.X, p.Y, delta)
-        GetType(Control).GetMethod("On" & kind, Flags).Invoke(target, {args})
+        Raise(target, kind, New MouseEventArgs(button, If(kind = "MouseDoubleClick", 2, 1), p.X, p.Y, delta))
+    End Sub
+
+    ''' <summary>Runs the message loop for a while, so the window manager and X server catch up.</summary>
+    Sub Settle(milliseconds As Integer)
+        Dim waited = Stopwatch.StartNew()
+        While waited.ElapsedMilliseconds < milliseconds
+            Application.DoEvents()
+        End While
     End Sub
 
     ''' <summary>

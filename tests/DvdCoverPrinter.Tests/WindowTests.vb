@@ -24,14 +24,6 @@ Public Class WindowTests
         End Using
     End Sub
 
-    ''' <summary>Lets the window manager carry out what the window asked of it.</summary>
-    Private Shared Sub Settle()
-        Dim waited = Stopwatch.StartNew()
-        While waited.ElapsedMilliseconds < 500
-            Application.DoEvents()
-        End While
-    End Sub
-
     <Fact>
     Sub TitleBarMovesTheWindowAndSnapsItToTheTop()
         Using main = StartMain()
@@ -40,12 +32,12 @@ Public Class WindowTests
             Mouse(main.pnlTitleBar, "MouseDown", MouseButtons.Left, New Point(300, 20))
             Cursor.Position = start + New Size(340, 50)
             Mouse(main.lblFormTitle, "MouseMove", MouseButtons.Left, New Point(10, 10))
-            Settle()
+            Settle(500)
             Assert.Equal(start + New Size(40, 30), main.Location)
             Dim screen = Windows.Forms.Screen.GetWorkingArea(main)
             Cursor.Position = New Point(400, screen.Top + 2)
             Mouse(main.pnlTitleBar, "MouseUp", MouseButtons.Left, New Point(300, 20))
-            Settle()
+            Settle(500)
             Assert.Equal(screen, main.Bounds)
         End Using
     End Sub
@@ -53,8 +45,8 @@ Public Class WindowTests
     <Fact>
     Sub TitleBarDoubleClickMaximises()
         Using main = StartMain()
-            GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(main.pnlTitleBar, {EventArgs.Empty})
-            Settle()
+            Raise(main.pnlTitleBar, "DoubleClick", EventArgs.Empty)
+            Settle(500)
             Assert.Equal(Windows.Forms.Screen.GetWorkingArea(main), main.Bounds)
         End Using
     End Sub
@@ -63,11 +55,11 @@ Public Class WindowTests
     Sub WindowButtonsMaximiseMinimiseAndClose()
         Using main = StartMain()
             main.btnMaximize.PerformClick()
-            Settle()
+            Settle(500)
             Assert.Equal(Windows.Forms.Screen.GetWorkingArea(main), main.Bounds)
             Assert.Equal("🗗", main.btnMaximize.Text)
             main.btnMinimize.PerformClick()
-            Settle()
+            Settle(500)
             Assert.Equal(FormWindowState.Minimized, main.WindowState)
             main.btnClose.PerformClick()
             Assert.True(main.IsDisposed)
