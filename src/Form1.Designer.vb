@@ -201,10 +201,10 @@ Partial Class Form1
         ' 
         pnlTitleBar.BackColor = Color.FromArgb(CByte(45), CByte(45), CByte(48))
         pnlTitleBar.Controls.Add(pbIcon)
-        pnlTitleBar.Controls.Add(halfzwaar)
         pnlTitleBar.Controls.Add(btnMaximize)
         pnlTitleBar.Controls.Add(btnMinimize)
         pnlTitleBar.Controls.Add(btnClose)
+        pnlTitleBar.Controls.Add(halfzwaar)
         pnlTitleBar.Controls.Add(lblFormTitle)
         pnlTitleBar.Dock = DockStyle.Top
         pnlTitleBar.Location = New Point(0, 0)

@@ -54,14 +54,19 @@ Public Class WindowTests
     <Fact>
     Sub WindowButtonsMaximiseMinimiseAndClose()
         Using main = StartMain()
-            main.btnMaximize.PerformClick()
+            ' A click on a button's middle reaches the control that the title bar shows on top there.
+            Dim click = Sub(button As Button)
+                            Assert.Same(button, main.pnlTitleBar.GetChildAtPoint(Centre(button.Bounds)))
+                            button.PerformClick()
+                        End Sub
+            click(main.btnMaximize)
             Settle(500)
             Assert.Equal(Windows.Forms.Screen.GetWorkingArea(main), main.Bounds)
             Assert.Equal("🗗", main.btnMaximize.Text)
-            main.btnMinimize.PerformClick()
+            click(main.btnMinimize)
             Settle(500)
             Assert.Equal(FormWindowState.Minimized, main.WindowState)
-            main.btnClose.PerformClick()
+            click(main.btnClose)
             Assert.True(main.IsDisposed)
         End Using
     End Sub
