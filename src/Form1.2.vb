@@ -703,9 +703,9 @@ Partial Public Class Form1
                 g.FillRectangle(handleBrush, r.X - 3, r.Y - 3, 6, 6)
                 g.FillRectangle(handleBrush, r.Right - 3, r.Y - 3, 6, 6)
                 g.FillRectangle(handleBrush, r.X - 3, r.Bottom - 3, 6, 6)
-                ' The rotation handle sits SPINE_WIDTH_MM units, here 15, above the top edge; any
-                ' hit test for this handle needs the same offset.
-                g.FillEllipse(Brushes.Green, r.X + r.Width / 2 - 3, r.Y - SPINE_WIDTH_MM - 3, 8, 8)
+                ' The rotation handle is centred 24 units above the top edge, 20 above the 4-unit
+                ' padding, where picCanvas_MouseDown grabs it for every kind of item.
+                g.FillEllipse(Brushes.Green, r.X + r.Width / 2 - 4, r.Y - 24 - 4, 8, 8)
             End Using
 
             Using resizePen As New Pen(Color.Blue, 1.5F), whiteBrush As New SolidBrush(Color.White)

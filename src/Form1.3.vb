@@ -243,7 +243,7 @@ Partial Public Class Form1
                 g.FillRectangle(brush, absItemRect.X - 3, absItemRect.Y - 3, 6, 6)
                 g.FillRectangle(brush, absItemRect.Right - 3, absItemRect.Y - 3, 6, 6)
                 g.FillRectangle(brush, absItemRect.X - 3, absItemRect.Bottom - 3, 6, 6)
-                g.FillEllipse(Brushes.Green, absItemRect.X + absItemRect.Width / 2 - 3, absItemRect.Y - SPINE_WIDTH_MM - 3, 8, 8)
+                g.FillEllipse(Brushes.Green, absItemRect.X + absItemRect.Width / 2 - 4, absItemRect.Y - 24 - 4, 8, 8)
             End Using
 
             Using resizePen As New Pen(Color.Blue, 1.5F)

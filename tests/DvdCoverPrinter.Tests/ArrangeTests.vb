@@ -23,12 +23,17 @@ Public Class ArrangeTests
         Mouse(main.picCanvas, "MouseUp", MouseButtons.Left, [to])
     End Sub
 
-    ''' <summary>Drags the rotation handle of the selected picture to the pointer angle, clockwise from straight up.</summary>
+    ''' <summary>
+    ''' Drags the green rotation dot shown above the selected, unturned item to the pointer angle,
+    ''' clockwise from straight up.
+    ''' </summary>
     Private Shared Sub Rotate(main As Form1, item As CoverItem, degrees As Double)
         Dim r = Box(main, item)
+        Dim dot = Bounds(Render(main), Function(c) c.ToArgb() = Color.Green.ToArgb(), Rectangle.FromLTRB(CInt(r.Left), CInt(r.Top) - 40, CInt(r.Right), CInt(r.Top)))
+        Assert.False(dot.IsEmpty)
         Dim centre = New PointF(r.X + r.Width / 2, r.Y + r.Height / 2)
         Dim theta = (degrees - 90) * Math.PI / 180
-        Drag(main, Point.Round(New PointF(centre.X, r.Top - 24)), Point.Round(New PointF(centre.X + CSng(150 * Math.Cos(theta)), centre.Y + CSng(150 * Math.Sin(theta)))))
+        Drag(main, Ui.Centre(dot), Point.Round(New PointF(centre.X + CSng(150 * Math.Cos(theta)), centre.Y + CSng(150 * Math.Sin(theta)))))
     End Sub
 
     <Fact>
@@ -69,6 +74,18 @@ Public Class ArrangeTests
             Dim item = AddPicture(main, Color.Lime)
             Rotate(main, item, pointer)
             Assert.Equal(expected, item.RotationAngle, 0)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub BackgroundShapeTurnsFromItsDot()
+        Using main = StartMain()
+            Answer(AddressOf Ok)
+            main.btnBackground.PerformClick()
+            Dim shape = Items(main).Single()
+            Drag(main, Centre(Box(main, shape)), Centre(Box(main, shape)))
+            Rotate(main, shape, 91)
+            Assert.Equal(90.0F, shape.RotationAngle)
         End Using
     End Sub
 
