@@ -87,7 +87,6 @@ Partial Public Class Form1
         ' is empty.
         If Not String.IsNullOrEmpty(item.RtfText) Then
             Using rtb As New RichTextBox()
-                Me.Controls.Add(rtb)
                 rtb.Rtf = item.RtfText
                 rtb.Size = New Size(CInt(absItemRect.Width), CInt(absItemRect.Height))
                 rtb.BorderStyle = BorderStyle.None
@@ -103,7 +102,6 @@ Partial Public Class Form1
                     ' not scaled to the rect.
                     g.DrawImage(bmp, absItemRect.Location)
                 End Using
-                Me.Controls.Remove(rtb)
             End Using
         Else
             If item.UseGradient OrElse item.UseOutline Then

@@ -30,6 +30,15 @@ Public Class ItemTests
             Dim rich = Bounds(Render(main), AddressOf Dark, inside)
             Assert.False(rich.IsEmpty)
             Assert.True(rich.Width < plain.Width AndAlso rich.Height < plain.Height)
+            ' Painting the rich text puts no control on the form and starts no further paint.
+            Dim added = 0, paints = 0
+            AddHandler main.ControlAdded, Sub() added += 1
+            main.picCanvas.Invalidate()
+            main.picCanvas.Update()
+            Assert.Equal(0, added)
+            AddHandler main.picCanvas.Paint, Sub() paints += 1
+            Settle(1000)
+            Assert.InRange(paints, 0, 3)
             Answer(Sub(dlg)
                        Controls(dlg).OfType(Of RichTextBox)().Single().Text = "Changed"
                        Press(dlg, "Cancel")
