@@ -39,7 +39,9 @@ Public Class PrintTests
             Dim page As Bitmap = Nothing
             Answer(Sub(dlg)
                        Dim preview = Controls(dlg).OfType(Of PrintPreviewControl)().First()
+                       ' Mono lays out the page only once the preview has been laid out and painted.
                        Dim pages = CType(Field(preview, "page_infos"), Printing.PreviewPageInfo())
+                       If pages Is Nothing Then Throw New InvalidOperationException("The preview has not rendered its page yet.")
                        page = New Bitmap(pages.Single().Image)
                        dlg.Close()
                    End Sub)

@@ -108,17 +108,31 @@ Friend Module Ui
     ''' <summary>
     ''' Answers the modal forms that open next, each with the next handler, from a timer that the
     ''' dialog's own message loop runs. A timer does not tick again while its handler runs, so the
-    ''' later handlers get a timer of their own before this one runs.
+    ''' later handlers get a timer of their own before this one runs. While the dialog is not ready
+    ''' the handler throws, and it is tried again on later ticks; past a few seconds the dialog is
+    ''' closed and the test fails with its title.
     ''' </summary>
     Sub Answer(ParamArray handlers As Action(Of Form)())
         Dim handled = Application.OpenForms.Cast(Of Form)().ToList()
         Dim t As New Timer With {.Interval = 50}
+        Dim dlg As Form = Nothing
+        Dim seen As Stopwatch = Nothing
         AddHandler t.Tick, Sub()
-                               Dim dlg = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso Not handled.Contains(f))
-                               If dlg Is Nothing Then Return
+                               If dlg Is Nothing Then
+                                   dlg = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso Not handled.Contains(f))
+                                   If dlg Is Nothing Then Return
+                                   seen = Stopwatch.StartNew()
+                                   If handlers.Length > 1 Then Answer(handlers.Skip(1).ToArray())
+                               End If
                                t.Stop()
-                               If handlers.Length > 1 Then Answer(handlers.Skip(1).ToArray())
-                               handlers(0)(dlg)
+                               Try
+                                   handlers(0)(dlg)
+                               Catch notReady As Exception When seen.ElapsedMilliseconds < 5000
+                                   t.Start()
+                               Catch failed As Exception
+                                   dlg.Close()
+                                   Throw New Sdk.XunitException($"The dialog ""{dlg.Text}"" was not answered: {failed.Message}")
+                               End Try
                            End Sub
         t.Start()
     End Sub
@@ -131,6 +145,20 @@ Friend Module Ui
     ''' <summary>Types a path into Mono's file dialog and confirms it.</summary>
     Function ChooseFile(path As String) As Action(Of Form)
         Return Sub(dlg)
+                   ' Mono's file view is filled later, and then a thread draws thumbnails of the
+                   ' folder's images, holding a lock while it waits for this thread; confirming the
+                   ' dialog meanwhile takes that lock and deadlocks. So the thumbnails are stopped
+                   ' first, and the dialog is confirmed on a later tick, once the lock is free.
+                   Dim thumbnails = Field(Controls(dlg).Single(Function(c) c.GetType().Name = "MWFFileView"), "thumbCreator")
+                   If thumbnails Is Nothing Then Throw New InvalidOperationException("The file view is not filled yet.")
+                   Dim stopped = thumbnails.GetType().GetField("stopped", Flags)
+                   If Not CBool(stopped.GetValue(thumbnails)) Then
+                       stopped.SetValue(thumbnails, True)
+                       Throw New InvalidOperationException("The thumbnails are being stopped.")
+                   End If
+                   Dim busy = Field(thumbnails, "lockobject")
+                   If Not Threading.Monitor.TryEnter(busy) Then Throw New InvalidOperationException("A thumbnail is still being drawn.")
+                   Threading.Monitor.Exit(busy)
                    ' The dialog holds two plain combo boxes: the file types, then the file name.
                    Controls(dlg).Where(Function(c) c.GetType() Is GetType(ComboBox)).ElementAt(1).Text = path
                    CType(dlg.AcceptButton, Button).PerformClick()
