@@ -83,7 +83,8 @@ Public Class ArrangeTests
             Answer(AddressOf Ok)
             main.btnBackground.PerformClick()
             Dim shape = Items(main).Single()
-            Drag(main, Centre(Box(main, shape)), Centre(Box(main, shape)))
+            Dim middle = Centre(Box(main, shape))
+            Drag(main, middle, middle)
             Rotate(main, shape, 91)
             Assert.Equal(90.0F, shape.RotationAngle)
         End Using

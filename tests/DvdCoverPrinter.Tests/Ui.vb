@@ -127,7 +127,7 @@ Friend Module Ui
                                t.Stop()
                                Try
                                    handlers(0)(dlg)
-                               Catch notReady As Exception When seen.ElapsedMilliseconds < 5000
+                               Catch When seen.ElapsedMilliseconds < 5000
                                    t.Start()
                                Catch failed As Exception
                                    dlg.Close()
