@@ -126,6 +126,7 @@ Friend Module Ui
                                End If
                                t.Stop()
                                Try
+                                   StopThumbnails(dlg)
                                    handlers(0)(dlg)
                                Catch When seen.ElapsedMilliseconds < 5000
                                    t.Start()
@@ -137,6 +138,27 @@ Friend Module Ui
         t.Start()
     End Sub
 
+    ''' <summary>
+    ''' Mono's file view is filled later, and then a thread draws thumbnails of the folder's images,
+    ''' holding a lock while it waits for this thread; closing the dialog meanwhile takes that lock
+    ''' and deadlocks. So the thumbnails are stopped first, and this throws, for Answer to try again
+    ''' on a later tick, until the lock is free. Other dialogs pass at once.
+    ''' </summary>
+    Private Sub StopThumbnails(dlg As Form)
+        Dim view = Controls(dlg).SingleOrDefault(Function(c) c.GetType().Name = "MWFFileView")
+        If view Is Nothing Then Return
+        Dim thumbnails = Field(view, "thumbCreator")
+        If thumbnails Is Nothing Then Throw New InvalidOperationException("The file view is not filled yet.")
+        Dim stopped = thumbnails.GetType().GetField("stopped", Flags)
+        If Not CBool(stopped.GetValue(thumbnails)) Then
+            stopped.SetValue(thumbnails, True)
+            Throw New InvalidOperationException("The thumbnails are being stopped.")
+        End If
+        Dim busy = Field(thumbnails, "lockobject")
+        If Not Threading.Monitor.TryEnter(busy) Then Throw New InvalidOperationException("A thumbnail is still being drawn.")
+        Threading.Monitor.Exit(busy)
+    End Sub
+
     ''' <summary>Clicks the button that shows this text.</summary>
     Sub Press(dlg As Form, text As String)
         Controls(dlg).OfType(Of Button)().First(Function(b) b.Text = text).PerformClick()
@@ -145,20 +167,6 @@ Friend Module Ui
     ''' <summary>Types a path into Mono's file dialog and confirms it.</summary>
     Function ChooseFile(path As String) As Action(Of Form)
         Return Sub(dlg)
-                   ' Mono's file view is filled later, and then a thread draws thumbnails of the
-                   ' folder's images, holding a lock while it waits for this thread; confirming the
-                   ' dialog meanwhile takes that lock and deadlocks. So the thumbnails are stopped
-                   ' first, and the dialog is confirmed on a later tick, once the lock is free.
-                   Dim thumbnails = Field(Controls(dlg).Single(Function(c) c.GetType().Name = "MWFFileView"), "thumbCreator")
-                   If thumbnails Is Nothing Then Throw New InvalidOperationException("The file view is not filled yet.")
-                   Dim stopped = thumbnails.GetType().GetField("stopped", Flags)
-                   If Not CBool(stopped.GetValue(thumbnails)) Then
-                       stopped.SetValue(thumbnails, True)
-                       Throw New InvalidOperationException("The thumbnails are being stopped.")
-                   End If
-                   Dim busy = Field(thumbnails, "lockobject")
-                   If Not Threading.Monitor.TryEnter(busy) Then Throw New InvalidOperationException("A thumbnail is still being drawn.")
-                   Threading.Monitor.Exit(busy)
                    ' The dialog holds two plain combo boxes: the file types, then the file name.
                    Controls(dlg).Where(Function(c) c.GetType() Is GetType(ComboBox)).ElementAt(1).Text = path
                    CType(dlg.AcceptButton, Button).PerformClick()
