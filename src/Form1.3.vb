@@ -87,6 +87,9 @@ Partial Public Class Form1
         ' is empty.
         If Not String.IsNullOrEmpty(item.RtfText) Then
             Using rtb As New RichTextBox()
+                ' The box lays out its lines only once it has a handle, so the handle is made
+                ' before the Rtf is set. The box is never put on the form.
+                rtb.CreateControl()
                 rtb.Rtf = item.RtfText
                 rtb.Size = New Size(CInt(absItemRect.Width), CInt(absItemRect.Height))
                 rtb.BorderStyle = BorderStyle.None

@@ -30,6 +30,13 @@ Public Class ItemTests
             Dim rich = Bounds(Render(main), AddressOf Dark, inside)
             Assert.False(rich.IsEmpty)
             Assert.True(rich.Width < plain.Width AndAlso rich.Height < plain.Height)
+            ' A second line is drawn under the first, so the ink is over twice as tall.
+            Answer(Sub(dlg)
+                       Controls(dlg).OfType(Of RichTextBox)().Single().Text = "Hello" & vbLf & "Hello"
+                       Press(dlg, "OK")
+                   End Sub)
+            Mouse(main.picCanvas, "MouseDoubleClick", MouseButtons.Left, At(main, 0.5, 0.4))
+            Assert.InRange(Bounds(Render(main), AddressOf Dark, inside).Height, 2 * rich.Height, inside.Height)
             ' Painting the rich text puts no control on the form and starts no further paint.
             Dim added = 0, paints = 0
             AddHandler main.ControlAdded, Sub() added += 1
@@ -44,7 +51,7 @@ Public Class ItemTests
                        Press(dlg, "Cancel")
                    End Sub)
             Mouse(main.picCanvas, "MouseDoubleClick", MouseButtons.Left, At(main, 0.5, 0.4))
-            Assert.Equal("Hello", item.Text)
+            Assert.Equal("Hello" & vbLf & "Hello", item.Text)
         End Using
     End Sub
 
