@@ -651,11 +651,11 @@ Public Class RoundedButton
                     g.FillPath(brush, path)
                 End Using
 
-                Using pen As New Pen(Color.FromArgb(20, Color.Black), 1)
+                Using pen As New Pen(Color.FromArgb(20, Color.Black), 1), outline As GraphicsPath = GetFigurePath(visibleRect, _cornerRadius - 1)
                     ' The outline uses a rectangle shrunk by 1 pixel and a radius 1 smaller,
                     ' so it stays inside the clipped Region. The alpha of 20 makes it a faint
                     ' edge.
-                    g.DrawPath(pen, GetFigurePath(visibleRect, _cornerRadius - 1))
+                    g.DrawPath(pen, outline)
                 End Using
             End Using
         Else

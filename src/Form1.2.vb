@@ -197,13 +197,14 @@ Partial Public Class Form1
                     logoItem.ForeColor = Color.White ' In case the default theme changes on hover
 
                     Dim strPath = fi.FullName
-                    ' A file that cannot be read as an image still gets a menu entry, only without
-                    ' a thumbnail.
+                    ' A file that cannot be read as an image gets no menu entry, as its click could
+                    ' not load it.
                     Try
                         Using img2 = Image.FromFile(strPath)
                             logoItem.Image = New Bitmap(img2, New Size(16, 16)) 'Create thumbnail
                         End Using
                     Catch
+                        Continue For
                     End Try
                     ' strPath is declared inside the loop, so each handler keeps its own file.
                     ' Every click reads the file again, so each added logo gets its own Image
@@ -323,41 +324,73 @@ Partial Public Class Form1
 
     Private Sub btnLoadBack_Click(sender As Object, e As EventArgs) Handles btnLoadBack.Click, tsBack.Click
         If ofd.ShowDialog() = DialogResult.OK Then
-            backImagePath = ofd.FileName
-            imgBack = Image.FromFile(backImagePath)
-            ' DrawCover prefers imgFullCover whenever it is set, so it is dropped here or the
-            ' newly loaded panel would never show.
-            imgFullCover = Nothing
-            picCanvas.Invalidate()
+            Try
+                ' The new image is read first, so a file that is no image leaves the panel and its
+                ' path as they were; the image it replaces is released.
+                Dim loaded = Image.FromFile(ofd.FileName)
+                If imgBack IsNot Nothing Then imgBack.Dispose()
+                backImagePath = ofd.FileName
+                imgBack = loaded
+                ' DrawCover prefers imgFullCover whenever it is set, so it is dropped here, with
+                ' its path, or the newly loaded panel would never show, nor after a save and open.
+                If imgFullCover IsNot Nothing Then imgFullCover.Dispose()
+                imgFullCover = Nothing
+                fullCoverImagePath = ""
+                picCanvas.Invalidate()
+            Catch ex As Exception
+                MessageBox.Show("Could not load image: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End If
     End Sub
 
     Private Sub btnLoadSpine_Click(sender As Object, e As EventArgs) Handles btnLoadSpine.Click, tsSpine.Click
         If ofd.ShowDialog() = DialogResult.OK Then
-            spineImagePath = ofd.FileName
-            imgSpine = Image.FromFile(spineImagePath)
-            imgFullCover = Nothing
-            picCanvas.Invalidate()
+            Try
+                Dim loaded = Image.FromFile(ofd.FileName)
+                If imgSpine IsNot Nothing Then imgSpine.Dispose()
+                spineImagePath = ofd.FileName
+                imgSpine = loaded
+                If imgFullCover IsNot Nothing Then imgFullCover.Dispose()
+                imgFullCover = Nothing
+                fullCoverImagePath = ""
+                picCanvas.Invalidate()
+            Catch ex As Exception
+                MessageBox.Show("Could not load image: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End If
     End Sub
 
     Private Sub btnLoadFront_Click(sender As Object, e As EventArgs) Handles btnLoadFront.Click, tsFront.Click
         If ofd.ShowDialog() = DialogResult.OK Then
-            frontImagePath = ofd.FileName
-            imgFront = Image.FromFile(frontImagePath)
-            imgFullCover = Nothing
-            picCanvas.Invalidate()
+            Try
+                Dim loaded = Image.FromFile(ofd.FileName)
+                If imgFront IsNot Nothing Then imgFront.Dispose()
+                frontImagePath = ofd.FileName
+                imgFront = loaded
+                If imgFullCover IsNot Nothing Then imgFullCover.Dispose()
+                imgFullCover = Nothing
+                fullCoverImagePath = ""
+                picCanvas.Invalidate()
+            Catch ex As Exception
+                MessageBox.Show("Could not load image: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End If
     End Sub
 
     Private Sub btnLoadFull_Click(sender As Object, e As EventArgs) Handles btnLoadFull.Click, tsFull.Click
         ' Existing functionality for loading a pre-printed full cover
         If ofd.ShowDialog() = DialogResult.OK Then
-            fullCoverImagePath = ofd.FileName
-            ' Panel images are kept, so they show again once a single panel load clears the full
-            ' cover.
-            imgFullCover = Image.FromFile(fullCoverImagePath)
-            picCanvas.Invalidate()
+            Try
+                Dim loaded = Image.FromFile(ofd.FileName)
+                If imgFullCover IsNot Nothing Then imgFullCover.Dispose()
+                fullCoverImagePath = ofd.FileName
+                ' Panel images are kept, so they show again once a single panel load clears the
+                ' full cover.
+                imgFullCover = loaded
+                picCanvas.Invalidate()
+            Catch ex As Exception
+                MessageBox.Show("Could not load image: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End If
     End Sub
 

@@ -362,8 +362,8 @@ Partial Public Class Form1
 
         Dim state = g.Save()
         ' Alpha 180 keeps the grey watermark partly see-through over the cover.
-        Using brush As New SolidBrush(Color.FromArgb(180, 200, 200, 200)), font As New Font("Segoe UI", If(isVertical, 8, 16), FontStyle.Bold)
-            Dim format As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
+        Using brush As New SolidBrush(Color.FromArgb(180, 200, 200, 200)), font As New Font("Segoe UI", If(isVertical, 8, 16), FontStyle.Bold),
+              format As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
             If isVertical Then
                 g.TranslateTransform(rect.X + rect.Width / 2, rect.Y + rect.Height / 2)
                 g.RotateTransform(90)
@@ -392,9 +392,8 @@ Partial Public Class Form1
 
             If absItemRect.Width > 0 AndAlso absItemRect.Height > 0 Then
                 Dim savedState As GraphicsState = Nothing
-                ' Rotation is applied only on screen. When printing, items are drawn unrotated in
-                ' their absolute rect.
-                If (item.RotationAngle <> 0 AndAlso Not isPrinting) Then
+                ' Rotation is applied on screen and in print alike, so the print matches the design.
+                If item.RotationAngle <> 0 Then
                     savedState = g.Save()
                     g.TranslateTransform(absItemRect.X + absItemRect.Width / 2, absItemRect.Y + absItemRect.Height / 2)
                     g.RotateTransform(item.RotationAngle)
@@ -402,15 +401,16 @@ Partial Public Class Form1
 
                 ' In the rotated space the origin is the item centre, so the rect is re-centred on
                 ' it.
-                Dim drawingRect = If((item.RotationAngle <> 0 AndAlso Not isPrinting), New RectangleF(-absItemRect.Width / 2, -absItemRect.Height / 2, absItemRect.Width, absItemRect.Height), absItemRect)
+                Dim drawingRect = If(item.RotationAngle <> 0, New RectangleF(-absItemRect.Width / 2, -absItemRect.Height / 2, absItemRect.Width, absItemRect.Height), absItemRect)
 
                 If Not String.IsNullOrEmpty(item.RtfText) Then
                     Using rtb As New RichTextBox()
+                        rtb.CreateControl()
                         rtb.Rtf = item.RtfText
                         rtb.Size = New Size(CInt(absItemRect.Width), CInt(absItemRect.Height))
                         rtb.BorderStyle = BorderStyle.None
                         rtb.BackColor = Color.White
-                        Using bmp As New Bitmap(CInt(absItemRect.Width), CInt(absItemRect.Height))
+                        Using bmp As New Bitmap(CInt(Math.Max(1.0F, absItemRect.Width)), CInt(Math.Max(1.0F, absItemRect.Height)))
                             rtb.DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
                             bmp.MakeTransparent(Color.White)
                             g.DrawImage(bmp, drawingRect.Location)
@@ -418,11 +418,12 @@ Partial Public Class Form1
                     End Using
                 Else
                     Using brush As New SolidBrush(item.Color)
-                        If (item.RotationAngle <> 0 AndAlso Not isPrinting) Then
+                        If item.RotationAngle <> 0 Then
                             ' Rotated text is centred in its rect. Unrotated text uses the default
                             ' top-left layout.
-                            Dim sf = New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
-                            g.DrawString(item.Text, item.Font, brush, drawingRect, sf)
+                            Using sf As New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
+                                g.DrawString(item.Text, item.Font, brush, drawingRect, sf)
+                            End Using
                         Else
                             g.DrawString(item.Text, item.Font, brush, absItemRect)
                         End If
@@ -586,8 +587,9 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' This returns the rect used around a text item, padded by 4 on each side. For outline and
-    ''' gradient text it is the glyph bounds, fitted at 95% with Near alignment. For other items it
-    ''' is the item rect. A zero or negative rect is returned unpadded.
+    ''' gradient text it is the glyph bounds, fitted at 90% with the item's alignment, as
+    ''' DrawSingleTextItem draws them. For other items it is the item rect. A zero or negative rect
+    ''' is returned unpadded.
     ''' </summary>
     Private Function GetItemPaddedRect(item As CoverTextItem, totalCoverRect As RectangleF) As RectangleF
         Dim absRect As New RectangleF(
@@ -605,7 +607,7 @@ Partial Public Class Form1
         If String.IsNullOrEmpty(item.RtfText) Then
             If item.UseGradient OrElse item.UseOutline Then
                 Using fmt As New StringFormat()
-                    fmt.Alignment = StringAlignment.Near
+                    fmt.Alignment = item.Alignment
                     fmt.LineAlignment = StringAlignment.Near
                     fmt.FormatFlags = StringFormatFlags.MeasureTrailingSpaces Or StringFormatFlags.NoWrap
 
@@ -613,8 +615,8 @@ Partial Public Class Form1
                         basePath.AddString(item.Text, item.Font.FontFamily, item.Font.Style, 10, New RectangleF(0, 0, 10000, 10000), fmt)
                         Dim pathBounds = basePath.GetBounds()
                         If pathBounds.Width > 0 AndAlso pathBounds.Height > 0 Then
-                            Dim scaleX = (absRect.Width * 0.95F) / pathBounds.Width
-                            Dim scaleY = (absRect.Height * 0.95F) / pathBounds.Height
+                            Dim scaleX = (absRect.Width * 0.9F) / pathBounds.Width
+                            Dim scaleY = (absRect.Height * 0.9F) / pathBounds.Height
                             Dim finalScale = Math.Min(scaleX, scaleY)
                             calculatedFontSize = Math.Max(6, 10 * finalScale)
                         Else

@@ -149,9 +149,9 @@ Partial Public Class Form1
         If e.Button = MouseButtons.Left Then
             picCanvas.Focus()
             Dim pos = GetUnzoomedMousePoint(e.Location)
-            ' Drag deltas are measured from this point. It is kept as a rounded Point, so every
-            ' delta is taken against whole units.
-            lastMousePos = Point.Round(pos)
+            ' Drag deltas are measured from this point. It keeps its fractions, so a drag while
+            ' zoomed does not drift from the pointer.
+            lastMousePos = pos
 
             Dim groupRect As RectangleF
             ' Front-only and slimline covers place items on the front rect. The jewel-case back
@@ -532,9 +532,9 @@ Partial Public Class Form1
                         ElseIf textItem.UseGradient OrElse textItem.UseOutline Then
                             Using sf As New StringFormat()
                                 sf.Alignment = textItem.Alignment
-                                ' This measurement centres lines vertically, while the click tests
-                                ' use Near alignment.
-                                sf.LineAlignment = StringAlignment.Center
+                                ' Lines are laid out from the top, as the drawing and the click
+                                ' tests do, so the text turns about the centre they use.
+                                sf.LineAlignment = StringAlignment.Near
                                 sf.FormatFlags = StringFormatFlags.MeasureTrailingSpaces Or StringFormatFlags.NoWrap
                                 Dim desiredFontSize As Single = 10.0F
                                 Using tempPath As New GraphicsPath()
@@ -634,7 +634,7 @@ Partial Public Class Form1
 
         ' Advancing the reference point each move makes deltas incremental, which every relative
         ' update above depends on.
-        lastMousePos = Point.Round(currentPos)
+        lastMousePos = currentPos
     End Sub
 
     ''' <summary>

@@ -527,38 +527,41 @@ Partial Public Class Form1
         Dim btnPaste As New Button() With {.Text = "Paste", .Left = 350, .Top = 270, .Width = 90, .Height = 30}
 
         ' Event handlers for inline buttons
-        AddHandler btnBold.Click, Sub() textBox.SelectionFont = New Font(textBox.SelectionFont, textBox.SelectionFont.Style Xor FontStyle.Bold)
+        AddHandler btnBold.Click, Sub() textBox.SelectionFont = New Font(If(textBox.SelectionFont, textBox.Font), If(textBox.SelectionFont, textBox.Font).Style Xor FontStyle.Bold)
         ' Each style button flips one flag with Xor on the selection's font and keeps the
-        ' other flags.
-        AddHandler btnItalic.Click, Sub() textBox.SelectionFont = New Font(textBox.SelectionFont, textBox.SelectionFont.Style Xor FontStyle.Italic)
-        AddHandler btnUnderline.Click, Sub() textBox.SelectionFont = New Font(textBox.SelectionFont, textBox.SelectionFont.Style Xor FontStyle.Underline)
+        ' other flags. A selection of several fonts has no SelectionFont, so the box's own font
+        ' stands in for it.
+        AddHandler btnItalic.Click, Sub() textBox.SelectionFont = New Font(If(textBox.SelectionFont, textBox.Font), If(textBox.SelectionFont, textBox.Font).Style Xor FontStyle.Italic)
+        AddHandler btnUnderline.Click, Sub() textBox.SelectionFont = New Font(If(textBox.SelectionFont, textBox.Font), If(textBox.SelectionFont, textBox.Font).Style Xor FontStyle.Underline)
         AddHandler btnFont.Click, Sub()
-                                      Dim fDialog As New FontDialog()
-                                      ' The selection is saved before the dialog and
-                                      ' re-applied afterwards so the chosen font goes to the
-                                      ' same range.
-                                      Dim selStart = textBox.SelectionStart
-                                      Dim selLen = textBox.SelectionLength
-                                      fDialog.Font = textBox.SelectionFont
-                                      textBox.Select(selStart, selLen)
-                                      fDialog.ShowColor = False
-                                      If fDialog.ShowDialog() = DialogResult.OK Then
+                                      Using fDialog As New FontDialog()
+                                          ' The selection is saved before the dialog and
+                                          ' re-applied afterwards so the chosen font goes to the
+                                          ' same range.
+                                          Dim selStart = textBox.SelectionStart
+                                          Dim selLen = textBox.SelectionLength
+                                          fDialog.Font = textBox.SelectionFont
                                           textBox.Select(selStart, selLen)
-                                          textBox.SelectionFont = fDialog.Font
-                                      End If
+                                          fDialog.ShowColor = False
+                                          If fDialog.ShowDialog() = DialogResult.OK Then
+                                              textBox.Select(selStart, selLen)
+                                              textBox.SelectionFont = fDialog.Font
+                                          End If
+                                      End Using
                                   End Sub
         AddHandler btnColor.Click, Sub()
-                                       Dim cDialog As New ColorDialog()
-                                       ' Same save-and-restore of the selection as for the
-                                       ' font, so the colour lands on the original range.
-                                       Dim selStart = textBox.SelectionStart
-                                       Dim selLen = textBox.SelectionLength
-                                       cDialog.Color = textBox.SelectionColor
-                                       textBox.Select(selStart, selLen)
-                                       If cDialog.ShowDialog() = DialogResult.OK Then
+                                       Using cDialog As New ColorDialog()
+                                           ' Same save-and-restore of the selection as for the
+                                           ' font, so the colour lands on the original range.
+                                           Dim selStart = textBox.SelectionStart
+                                           Dim selLen = textBox.SelectionLength
+                                           cDialog.Color = textBox.SelectionColor
                                            textBox.Select(selStart, selLen)
-                                           textBox.SelectionColor = cDialog.Color
-                                       End If
+                                           If cDialog.ShowDialog() = DialogResult.OK Then
+                                               textBox.Select(selStart, selLen)
+                                               textBox.SelectionColor = cDialog.Color
+                                           End If
+                                       End Using
                                    End Sub
         AddHandler btnPaste.Click, Sub() textBox.Paste()
 
@@ -574,8 +577,10 @@ Partial Public Class Form1
             ' unchanged.
             currentItem.RtfText = textBox.Rtf
             currentItem.Text = textBox.Text
+            form.Dispose()
             Return True
         End If
+        form.Dispose()
         Return False
     End Function
 

@@ -96,10 +96,11 @@ Partial Public Class Form1
             Try
                 Dim newImg As Image
                 Using fs As New FileStream(ofd.FileName, FileMode.Open, FileAccess.Read)
-                    Using ms As New MemoryStream()
-                        fs.CopyTo(ms)
-                        newImg = Image.FromStream(ms)
-                    End Using
+                    ' The image reads from its stream for as long as it lives, so the memory
+                    ' stream is left open; only the file is closed.
+                    Dim ms As New MemoryStream()
+                    fs.CopyTo(ms)
+                    newImg = Image.FromStream(ms)
                 End Using
 
                 Dim relWidth As Single = 0.3F
@@ -163,7 +164,8 @@ Partial Public Class Form1
             extraImages.Clear()
             extraTexts.Clear()
 
-            For Each item In coverItems
+            For Each item In coverItems.OfType(Of ImageItem)()
+                If item.Image IsNot Nothing Then item.Image.Dispose()
             Next
             coverItems.Clear()
             activeItem = Nothing
@@ -221,13 +223,15 @@ Partial Public Class Form1
 
         If Not String.IsNullOrEmpty(item.RtfText) Then
             Using rtb As New RichTextBox()
+                rtb.CreateControl()
                 rtb.Rtf = item.RtfText
                 rtb.Size = New Size(itemRect.Width, itemRect.Height)
                 rtb.BorderStyle = BorderStyle.None
-                rtb.BackColor = Color.Transparent
+                ' A rich text box takes no transparent back colour; white is made clear below.
+                rtb.BackColor = Color.White
 
-                Using bmp As New Bitmap(itemRect.Width, itemRect.Height)
-                    rtb.DrawToBitmap(bmp, New Rectangle(0, 0, itemRect.Width, itemRect.Height))
+                Using bmp As New Bitmap(Math.Max(1, itemRect.Width), Math.Max(1, itemRect.Height))
+                    rtb.DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
                     bmp.MakeTransparent(Color.White)
                     g.DrawImage(bmp, itemRect.Location)
                 End Using
@@ -321,6 +325,9 @@ Partial Public Class Form1
                         currentCoverType = CType(proj.CoverType, CoverType)
                         cmbCoverType.SelectedIndex = CInt(currentCoverType)
 
+                        For Each item In coverItems.OfType(Of ImageItem)()
+                            If item.Image IsNot Nothing Then item.Image.Dispose()
+                        Next
                         coverItems.Clear()
                         If proj.TextItems IsNot Nothing Then coverItems.AddRange(proj.TextItems)
                         If proj.ImageItems IsNot Nothing Then coverItems.AddRange(proj.ImageItems)
@@ -331,10 +338,15 @@ Partial Public Class Form1
                         frontImagePath = If(proj.FrontImagePath, "")
                         fullCoverImagePath = If(proj.FullCoverImagePath, "")
 
+                        ' The images these replace are released once the new ones are loaded.
+                        Dim replaced = {imgBack, imgSpine, imgFront, imgFullCover}
                         imgBack = If(Not String.IsNullOrEmpty(backImagePath) AndAlso File.Exists(backImagePath), Image.FromFile(backImagePath), Nothing)
                         imgSpine = If(Not String.IsNullOrEmpty(spineImagePath) AndAlso File.Exists(spineImagePath), Image.FromFile(spineImagePath), Nothing)
                         imgFront = If(Not String.IsNullOrEmpty(frontImagePath) AndAlso File.Exists(frontImagePath), Image.FromFile(frontImagePath), Nothing)
                         imgFullCover = If(Not String.IsNullOrEmpty(fullCoverImagePath) AndAlso File.Exists(fullCoverImagePath), Image.FromFile(fullCoverImagePath), Nothing)
+                        For Each old In replaced
+                            If old IsNot Nothing Then old.Dispose()
+                        Next
 
                         activeItem = Nothing
                         activeTextItem = Nothing

@@ -97,7 +97,7 @@ Partial Public Class Form1
     Private isDragging As Boolean = False
     Private dragCursorPoint As Point
     Private currentDragTarget As DragTarget = DragTarget.None
-    Private lastMousePos As Point
+    Private lastMousePos As PointF
 
     ' Nieuw veld: huidige rechthoek voor de achterzijde.
     Private currentBackRect As RectangleF

@@ -99,9 +99,10 @@ Public Class ShapePropertiesForm
             dlg.Color = btnFillColor.BackColor
             If dlg.ShowDialog() = DialogResult.OK Then
                 btnFillColor.BackColor = dlg.Color
-                ' The preview reads the gradient from the item, but OK saves btnGradientColor,
-                ' which this handler leaves unchanged.
+                ' The preview reads the gradient from the item and OK saves btnGradientColor, so
+                ' both get the derived colour.
                 ShapeItem.GradientColor2 = ControlPaint.Light(dlg.Color, 0.8F)
+                btnGradientColor.BackColor = ShapeItem.GradientColor2
                 picPreview.Invalidate()
             End If
         End Using
@@ -262,14 +263,15 @@ Public Class ShapePropertiesForm
             overlay.Opacity = 0.05
             AddHandler overlay.MouseDown, Sub(s, ev)
                                               If ev.Button = MouseButtons.Left Then
-                                                  Dim bmp As New Bitmap(1, 1)
-                                                  Using g = Graphics.FromImage(bmp)
-                                                      g.CopyFromScreen(Cursor.Position, Point.Empty, New Size(1, 1))
+                                                  Using bmp As New Bitmap(1, 1)
+                                                      Using g = Graphics.FromImage(bmp)
+                                                          g.CopyFromScreen(Cursor.Position, Point.Empty, New Size(1, 1))
+                                                      End Using
+                                                      ' A pixel read from a bitmap is never
+                                                      ' Color.Empty, so callers treat Empty as a
+                                                      ' cancel (any non-left click).
+                                                      pickedColor = bmp.GetPixel(0, 0)
                                                   End Using
-                                                  ' A pixel read from a bitmap is never Color.Empty,
-                                                  ' so callers treat Empty as a cancel (any non-left
-                                                  ' click).
-                                                  pickedColor = bmp.GetPixel(0, 0)
                                                   overlay.DialogResult = DialogResult.OK
                                               Else
                                                   overlay.DialogResult = DialogResult.Cancel

@@ -323,17 +323,21 @@ Public Class TextPropertiesForm
 
             ' BACKGROUND
             If isSelected Then
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(0, 122, 204)), e.Bounds) ' Highlight color
+                Using highlightBrush As New SolidBrush(Color.FromArgb(0, 122, 204))
+                    e.Graphics.FillRectangle(highlightBrush, e.Bounds) ' Highlight color
+                End Using
             Else
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(40, 40, 40)), e.Bounds) 'Normal color
+                Using normalBrush As New SolidBrush(Color.FromArgb(40, 40, 40))
+                    e.Graphics.FillRectangle(normalBrush, e.Bounds) 'Normal color
+                End Using
             End If
 
             ' FONT
             Try
                 ' A family that cannot build a Regular font throws here, and the name is then
                 ' drawn in Arial.
-                Using fontPreview As New Font(fontName, 11, FontStyle.Regular)
-                    Dim textBrush As Brush = If(isSelected, Brushes.White, New SolidBrush(Color.FromArgb(220, 220, 220)))
+                Using fontPreview As New Font(fontName, 11, FontStyle.Regular),
+                      textBrush As New SolidBrush(If(isSelected, Color.White, Color.FromArgb(220, 220, 220)))
                     e.Graphics.DrawString(fontName, fontPreview, textBrush, e.Bounds.X + 4, e.Bounds.Y + 3)
                 End Using
             Catch ex As Exception

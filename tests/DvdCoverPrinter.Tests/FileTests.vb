@@ -9,6 +9,9 @@ Public Class FileTests
         Dim saved As CoverTextItem
         Using main = StartMain()
             main.cmbCoverType.SelectedIndex = 2
+            ' The full cover that the back image drops stays dropped once the project is opened.
+            Answer(ChooseFile(ImageFile(Color.Blue)))
+            main.btnLoadFull.PerformClick()
             Answer(ChooseFile(back))
             main.btnLoadBack.PerformClick()
             Answer(Sub(dlg)
@@ -140,6 +143,10 @@ Public Class FileTests
             main.btnAddImage.PerformClick()
             Assert.Equal({"Error"}, titles)
             Assert.Empty(Items(main))
+            Answer(ChooseFile(broken), OkNoting(titles))
+            main.btnLoadBack.PerformClick()
+            Assert.Equal({"Error", "Error"}, titles)
+            Assert.Equal("", CStr(Field(main, "backImagePath")))
         End Using
     End Sub
 

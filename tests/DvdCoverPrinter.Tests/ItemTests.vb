@@ -101,6 +101,8 @@ Public Class ItemTests
         Directory.CreateDirectory(logos)
         File.Copy(ImageFile(Color.Magenta, 30, 30), Path.Combine(logos, "star.png"), True)
         File.WriteAllText(Path.Combine(logos, "notes.txt"), "not a logo")
+        ' A file that is no image gets no entry, whose click would fail.
+        File.WriteAllText(Path.Combine(logos, "broken.png"), "not an image")
         Try
             Using main = StartMain()
                 Dim entry = main.ddbLogos.DropDownItems.Cast(Of ToolStripItem)().Single()
@@ -140,12 +142,19 @@ Public Class ItemTests
                            form.picPreview.DrawToBitmap(bmp, New Rectangle(Point.Empty, bmp.Size))
                            preview = bmp.GetPixel(bmp.Width \ 2, 20)
                        End Using
+                       Raise(form.btnFillColor, "Click", EventArgs.Empty)
                        Press(dlg, "OK")
-                   End Sub)
+                   End Sub, Sub(colours)
+                                CType(Field(colours, "owner"), ColorDialog).Color = Color.Blue
+                                Ok(colours)
+                            End Sub)
             Mouse(main.picCanvas, "MouseDoubleClick", MouseButtons.Left, At(main, 0.35, 0.47))
             Assert.InRange(preview.R, 205, 235)
             Assert.Equal(40, shape.CornerRadius)
             Assert.Equal(5.0F, shape.BorderWidth)
+            ' A new fill colour brings the lighter gradient colour that the preview shows.
+            Assert.Equal(Color.Blue.ToArgb(), shape.FillColor.ToArgb())
+            Assert.Equal(ControlPaint.Light(Color.Blue, 0.8F).ToArgb(), shape.GradientColor2.ToArgb())
         End Using
     End Sub
 
