@@ -318,10 +318,10 @@ Partial Public Class Form1
                         If canvasPosX < 25 OrElse canvasPosX > canvasWidth Then
                             Continue For
                         End If
-                        ' Every HTLEFT (10) mm gets a long labelled tick, every 5 mm a medium
-                        ' tick, and single millimetres only above zoom 1.5. VB's Mod gives 0 for
-                        ' -10 and -5 as well, so negative positions tick alike.
-                        If mmX Mod HTLEFT = 0 Then
+                        ' Every 10 mm gets a long labelled tick, every 5 mm a medium tick, and
+                        ' single millimetres only above zoom 1.5. VB's Mod gives 0 for -10 and -5
+                        ' as well, so negative positions tick alike.
+                        If mmX Mod 10 = 0 Then
                             g.DrawLine(rulerTickPen, canvasPosX, 15, canvasPosX, 25)
                             g.DrawString(mmX.ToString(), rulerTextFont, rulerTextBrush, canvasPosX - 6, 3)
                         ElseIf mmX Mod 5 = 0 Then
@@ -338,7 +338,7 @@ Partial Public Class Form1
                         If canvasPosY < 25 OrElse canvasPosY > canvasHeight Then
                             Continue For
                         End If
-                        If mmY Mod HTLEFT = 0 Then
+                        If mmY Mod 10 = 0 Then
                             g.DrawLine(rulerTickPen, 15, canvasPosY, 25, canvasPosY)
                             g.DrawString(mmY.ToString(), rulerTextFont, rulerTextBrush, 2, canvasPosY - 4)
                         ElseIf mmY Mod 5 = 0 Then

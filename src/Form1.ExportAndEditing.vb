@@ -585,31 +585,30 @@ Partial Public Class Form1
     End Function
 
     Private Sub DrawCropMarks(g As Graphics, rect As RectangleF)
-        ' Length of the marks, taken from the mm-template spine width
-        Dim spineWidthMM As Single = SPINE_WIDTH_MM  ' 15 mm
+        ' Length of the marks
+        Dim markLength As Single = 15.0F
 
         ' Offset of the marks relative to the edge
         Dim offset As Single = 5.0F
 
-        ' Lengths and offset are used directly in the Graphics' units, so the 15 taken from
-        ' SPINE_WIDTH_MM is not converted from millimetres. Each mark stops offset units short
+        ' Length and offset are in the Graphics' own units. Each mark stops offset units short
         ' of the edge.
         Using cropPen As New Pen(Color.Black, 1.0F)
             ' Top left corner (Back)
-            g.DrawLine(cropPen, rect.Left - offset - spineWidthMM, rect.Top, rect.Left - offset, rect.Top)
-            g.DrawLine(cropPen, rect.Left, rect.Top - offset - spineWidthMM, rect.Left, rect.Top - offset)
+            g.DrawLine(cropPen, rect.Left - offset - markLength, rect.Top, rect.Left - offset, rect.Top)
+            g.DrawLine(cropPen, rect.Left, rect.Top - offset - markLength, rect.Left, rect.Top - offset)
 
             ' Top right corner (Front)
-            g.DrawLine(cropPen, rect.Right + offset, rect.Top, rect.Right + offset + spineWidthMM, rect.Top)
-            g.DrawLine(cropPen, rect.Right, rect.Top - offset - spineWidthMM, rect.Right, rect.Top - offset)
+            g.DrawLine(cropPen, rect.Right + offset, rect.Top, rect.Right + offset + markLength, rect.Top)
+            g.DrawLine(cropPen, rect.Right, rect.Top - offset - markLength, rect.Right, rect.Top - offset)
 
             ' Bottom left corner (Back)
-            g.DrawLine(cropPen, rect.Left - offset - spineWidthMM, rect.Bottom, rect.Left - offset, rect.Bottom)
-            g.DrawLine(cropPen, rect.Left, rect.Bottom + offset, rect.Left, rect.Bottom + offset + spineWidthMM)
+            g.DrawLine(cropPen, rect.Left - offset - markLength, rect.Bottom, rect.Left - offset, rect.Bottom)
+            g.DrawLine(cropPen, rect.Left, rect.Bottom + offset, rect.Left, rect.Bottom + offset + markLength)
 
             ' Bottom right corner (Front)
-            g.DrawLine(cropPen, rect.Right + offset, rect.Bottom, rect.Right + offset + spineWidthMM, rect.Bottom)
-            g.DrawLine(cropPen, rect.Right, rect.Bottom + offset, rect.Right, rect.Bottom + offset + spineWidthMM)
+            g.DrawLine(cropPen, rect.Right + offset, rect.Bottom, rect.Right + offset + markLength, rect.Bottom)
+            g.DrawLine(cropPen, rect.Right, rect.Bottom + offset, rect.Right, rect.Bottom + offset + markLength)
         End Using
     End Sub
 

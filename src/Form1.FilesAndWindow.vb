@@ -40,7 +40,7 @@ Partial Public Class Form1
         MyBase.WndProc(m)
 
         If m.Msg = WM_NCHITTEST Then
-            Dim borderSize As Integer = HTLEFT
+            Dim borderSize As Integer = 10
             Dim pos As Point = Me.PointToClient(New Point(m.LParam.ToInt32()))
 
             If pos.X <= borderSize AndAlso pos.Y <= borderSize Then

@@ -595,9 +595,9 @@ Partial Public Class Form1
                         End If
                     Next
                     If Control.ModifierKeys = Keys.Shift Then
-                        ' Holding Shift rounds to multiples of SPINE_WIDTH_MM (15). For example,
-                        ' 37 / 15 = 2.47 rounds to 2, giving 30.
-                        angle = Math.Round(angle / SPINE_WIDTH_MM) * SPINE_WIDTH_MM
+                        ' Holding Shift rounds to multiples of 15. For example, 37 / 15 = 2.47
+                        ' rounds to 2, giving 30.
+                        angle = Math.Round(angle / 15) * 15
                     End If
                     activeItem.RotationAngle = angle
                     picCanvas.Invalidate()
