@@ -278,16 +278,16 @@ Partial Public Class Form1
         ' Item Rel* fractions are resolved against this rectangle, so it depends on the cover
         ' type. Front-only covers use the front panel, the jewel case back spans spine plus
         ' front, and other covers with both panels span back through front.
-        Dim frontR As RectangleF
+        Dim groupRect As RectangleF
         If currentCoverType = CoverType.CD_JewelCase_Front OrElse currentCoverType = CoverType.CD_SlimLine Then
-            frontR = currentFrontRect
+            groupRect = currentFrontRect
         ElseIf currentCoverType = CoverType.CD_JewelCase_Back Then
-            frontR = New RectangleF(currentSpineRect.X, currentSpineRect.Y, currentFrontRect.Right - currentSpineRect.Left, currentFrontRect.Height)
+            groupRect = New RectangleF(currentSpineRect.X, currentSpineRect.Y, currentFrontRect.Right - currentSpineRect.Left, currentFrontRect.Height)
         ElseIf currentBackRect.Width > 0 AndAlso currentFrontRect.Width > 0 Then
-            frontR = New RectangleF(currentBackRect.X, currentBackRect.Y, currentFrontRect.Right - currentBackRect.Left, currentFrontRect.Height)
+            groupRect = New RectangleF(currentBackRect.X, currentBackRect.Y, currentFrontRect.Right - currentBackRect.Left, currentFrontRect.Height)
         Else
             ' When one panel has zero width, whichever panel is present is used.
-            frontR = If(currentFrontRect.Width > 0, currentFrontRect, currentBackRect)
+            groupRect = If(currentFrontRect.Width > 0, currentFrontRect, currentBackRect)
         End If
 
         ' Check from top-most to bottom-most
@@ -297,10 +297,10 @@ Partial Public Class Form1
             If TypeOf item Is CoverTextItem Then
                 Dim ti As CoverTextItem = CType(item, CoverTextItem)
                 Dim area As New RectangleF(
-                frontR.X + frontR.Width * ti.RelX,
-                frontR.Y + frontR.Height * ti.RelY,
-                frontR.Width * ti.RelWidth,
-                frontR.Height * ti.RelHeight)
+                groupRect.X + groupRect.Width * ti.RelX,
+                groupRect.Y + groupRect.Height * ti.RelY,
+                groupRect.Width * ti.RelWidth,
+                groupRect.Height * ti.RelHeight)
 
                 ' Calculate autofit text area just as in DrawCover to accurately find boundaries
                 Dim drawArea As RectangleF = area
@@ -409,10 +409,10 @@ Partial Public Class Form1
             ElseIf TypeOf item Is CoverShapeItem Then
                 Dim si As CoverShapeItem = CType(item, CoverShapeItem)
                 Dim area As New RectangleF(
-                frontR.X + frontR.Width * si.RelX,
-                frontR.Y + frontR.Height * si.RelY,
-                frontR.Width * si.RelWidth,
-                frontR.Height * si.RelHeight)
+                groupRect.X + groupRect.Width * si.RelX,
+                groupRect.Y + groupRect.Height * si.RelY,
+                groupRect.Width * si.RelWidth,
+                groupRect.Height * si.RelHeight)
 
                 Dim cx As Single = area.X + area.Width / 2
                 Dim cy As Single = area.Y + area.Height / 2

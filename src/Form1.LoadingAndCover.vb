@@ -228,10 +228,10 @@ Partial Public Class Form1
 
         If e.Delta > 0 Then
             ' Zoom in
-            zoomFactor = Math.Min(4.0F, zoomFactor * 1.15F)
+            zoomFactor = Math.Min(MAX_ZOOM, zoomFactor * 1.15F)
         Else
             ' Zoom out
-            zoomFactor = Math.Max(0.5F, zoomFactor / 1.15F)
+            zoomFactor = Math.Max(MIN_ZOOM, zoomFactor / 1.15F)
         End If
 
         ' Only invalidate if zoom actually changed

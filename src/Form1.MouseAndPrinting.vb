@@ -437,15 +437,14 @@ Partial Public Class Form1
                 End If
                 Dim rotUnrot As New RectangleF(-7, -paddedRect.Height / 2 - 20 - 7, 14, 14)
                 Dim handleUnrot As New RectangleF(paddedRect.Width / 2 - 6, paddedRect.Height / 2 - 6, 12, 12)
-                ' The bottom-right square sets the first flag, which shows the resize cursor. The
-                ' square above the item sets the second, which shows the hand. These match the
-                ' cursors MouseDown sets when those drags start.
-                If handleUnrot.Contains(relX, relY) Then onRotationHandle = True
-                If rotUnrot.Contains(relX, relY) Then isResizeHandle = True
+                ' The bottom-right square shows the resize cursor and the square above the item
+                ' shows the hand. These match the cursors MouseDown sets when those drags start.
+                If handleUnrot.Contains(relX, relY) Then isResizeHandle = True
+                If rotUnrot.Contains(relX, relY) Then onRotationHandle = True
             End If
-            If onRotationHandle Then
+            If isResizeHandle Then
                 picCanvas.Cursor = Cursors.SizeNWSE
-            ElseIf isResizeHandle Then
+            ElseIf onRotationHandle Then
                 picCanvas.Cursor = Cursors.Hand
             Else
                 picCanvas.Cursor = Cursors.Default
