@@ -295,8 +295,8 @@ Partial Public Class Form1
     End Function
     Private Sub DrawRulers(g As Graphics, canvasWidth As Integer, canvasHeight As Integer, pixelsPerMm As Single)
         Using rulerBgBrush As New SolidBrush(Color.FromArgb(240, 240, 240))
-            g.FillRectangle(rulerBgBrush, 0, 0, CType(canvasWidth, Single), 25)
-            g.FillRectangle(rulerBgBrush, 0, 0, 25, CType(canvasHeight, Single))
+            g.FillRectangle(rulerBgBrush, 0, 0, canvasWidth, 25)
+            g.FillRectangle(rulerBgBrush, 0, 0, 25, canvasHeight)
             g.FillRectangle(rulerBgBrush, 0, 0, 25, 25)
         End Using
 
@@ -304,8 +304,8 @@ Partial Public Class Form1
             Using rulerTextFont As New Font("Arial", 7)
                 Using rulerTextBrush As New SolidBrush(Color.DimGray)
 
-                    g.DrawLine(rulerTickPen, 0, 25, CType(canvasWidth, Single), 25)
-                    g.DrawLine(rulerTickPen, 25, 0, 25, CType(canvasHeight, Single))
+                    g.DrawLine(rulerTickPen, 0, 25, canvasWidth, 25)
+                    g.DrawLine(rulerTickPen, 25, 0, 25, canvasHeight)
 
                     ' The visible millimetre range comes from the pan offset. For example,
                     ' pixelsPerMm 4, pan.X -100 and a canvas 800 wide give 25 to 225 mm.

@@ -172,19 +172,12 @@ Partial Public Class Form1
         'Load Preset Logos in the ToolStrip
         Dim logosFolder = Path.Combine(Application.StartupPath, "logos")
 
-
-        ' ---------------------------------------------------------------
-        ' 1. Set white text for the main dropdown
-        ToolStrip1.ForeColor = Color.White
-        ddbLogos.ForeColor = Color.White
-
         ' Without a logos folder, the dropdown keeps whatever items it already had.
         If Directory.Exists(logosFolder) Then
 
             ddbLogos.DropDownItems.Clear()
 
-            ' ---------------------------------------------------------------
-            ' 2. Add one sub‑menu per logo file
+            ' Add one sub‑menu per logo file
             Dim di As New DirectoryInfo(logosFolder)
             For Each fi In di.GetFiles("*.*")
                 Dim ext = fi.Extension.ToLower()
@@ -266,7 +259,7 @@ Partial Public Class Form1
 
         ' Height based on aspect ratio, compensated for image ratio vs. canvas ratio
         Dim imageRatio As Single = CSng(logoImage.Height) / CSng(logoImage.Width)
-        Dim canvasAspectRatio As Single = CSng(coverDims.TotalWidthMM) / CSng(coverDims.HeightMM)
+        Dim canvasAspectRatio As Single = coverDims.TotalWidthMM / coverDims.HeightMM
 
         ' Rel values are fractions of the cover's width and height separately, so the height
         ' fraction is multiplied by the cover's width-to-height ratio to keep the logo's own
@@ -287,7 +280,6 @@ Partial Public Class Form1
 
         Dim newImageItem As New ImageItem(logoImage, defaultX, defaultY, defaultWidth, defaultHeight, imagePath)
         newImageItem.IsSelected = True
-        newImageItem.ImagePath = imagePath
 
         coverItems.Add(newImageItem)
         activeItem = newImageItem

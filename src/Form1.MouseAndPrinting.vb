@@ -332,8 +332,8 @@ Partial Public Class Form1
         ' previous one.
         If isPanning Then
             ' Compute the delta directly from canvas coordinates.
-            Dim dx As Single = CSng(e.X - panStartPos.X)
-            Dim dy As Single = CSng(e.Y - panStartPos.Y)
+            Dim dx As Single = e.X - panStartPos.X
+            Dim dy As Single = e.Y - panStartPos.Y
             panOffset.X += dx
             panOffset.Y += dy
             panStartPos = e.Location  ' Update pan start position
@@ -453,11 +453,7 @@ Partial Public Class Form1
         End If
 
         ' A held button with no drag target, such as after a miss, does nothing.
-        If currentDragTarget <> DragTarget.None Then
-
-        Else
-            Exit Sub
-        End If
+        If currentDragTarget = DragTarget.None Then Exit Sub
 
         Dim deltaX = currentPos.X - lastMousePos.X
         Dim deltaY = currentPos.Y - lastMousePos.Y
@@ -694,11 +690,6 @@ Partial Public Class Form1
             picCanvas.Cursor = Cursors.Default
             Return
         End If
-
-        currentDragTarget = DragTarget.None
-        picCanvas.Cursor = Cursors.Default
-
-        GetUnzoomedMousePoint(e.Location)
 
         currentDragTarget = DragTarget.None
         picCanvas.Cursor = Cursors.Default

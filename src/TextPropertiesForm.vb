@@ -2,7 +2,6 @@ Imports System.ComponentModel
 Imports System.Drawing.Drawing2D
 Imports System.Drawing.Text
 Imports System.Runtime.InteropServices
-Imports DvdCoverPrinter.CoverTextItem
 
 Public Class TextPropertiesForm
 #Region "Variables"
@@ -406,7 +405,7 @@ Public Class TextPropertiesForm
                         path.AddString("Aa", demoFont.FontFamily, demoFont.Style, 30, rect, sf)
 
                         ' Pen for outline
-                        Dim penWidth = Math.Max(1.0F, CSng(OutlineWidth))
+                        Dim penWidth = Math.Max(1.0F, OutlineWidth)
                         Using outlinePen As New Pen(OutlineColor, penWidth)
                             outlinePen.LineJoin = Drawing2D.LineJoin.Round
                             ' The outline is drawn before the fill, so the white interior covers
