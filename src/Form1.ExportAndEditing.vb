@@ -123,7 +123,6 @@ Partial Public Class Form1
                     ' Draw background
                     g.Clear(Color.White)
 
-                    ' Draw EXACTLY ONCE
                     Dim targetRect = New RectangleF(0, 0, imgW, imgH)
                     ' The bitmap is cleared to white first so a PNG export is opaque wherever
                     ' DrawCover paints nothing. The target spans the whole bitmap, so the

@@ -6,7 +6,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     ' ==========================================
-    ' Project Data Paths
+    ' Cover Types and Drag Targets
     ' ==========================================
 
     Public Enum CoverType
@@ -405,7 +405,7 @@ Partial Public Class Form1
         End Using
     End Sub
 
-#Region "Extra Images on Cover"
+#Region "Background Shapes"
 
     Private Sub btnBackground_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBackground.Click
         Dim newShape As New CoverShapeItem() With {

@@ -370,7 +370,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub btnLoadFull_Click(sender As Object, e As EventArgs) Handles btnLoadFull.Click, tsFull.Click
-        ' Existing functionality for loading a pre-printed full cover
+        ' Loads a pre-printed full cover
         If ofd.ShowDialog() = DialogResult.OK Then
             Try
                 Dim loaded = Image.FromFile(ofd.FileName)
@@ -612,11 +612,9 @@ Partial Public Class Form1
         ' Draw all items (text or images)
         For Each item In coverItems
             If TypeOf item Is CoverTextItem Then
-                ' Existing text drawing logic
                 Dim textItem As CoverTextItem = CType(item, CoverTextItem)
                 DrawSingleTextItem(g, textItem, bounds, isPrinting)
             ElseIf TypeOf item Is ImageItem Then
-                ' Existing image drawing logic
                 Dim imageItem As ImageItem = CType(item, ImageItem)
                 DrawSingleImageItem(g, imageItem, bounds, isPrinting)
             End If

@@ -4,9 +4,6 @@ Imports System.Drawing.Printing
 Partial Public Class Form1
     Inherits Form
 
-
-    ' For holding extra items
-
     ''' <summary>
     ''' Middle button pans, right button selects the item under the pointer and opens the layer
     ''' menu, and left button starts a move, resize or rotate drag, or selects the main title.

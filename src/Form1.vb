@@ -66,16 +66,16 @@ Partial Public Class Form1
     Private Const SPINE_WIDTH_MM As Single = 15
     Private Const BACK_WIDTH_MM As Single = 129
 
-    ' Nieuw: Lijsten voor extra tekst- en afbeelding‑items.
+    ' Lijsten voor extra tekst- en afbeelding‑items.
     Private extraTexts As New List(Of CoverTextItem)
     Private activeTextItem As CoverTextItem = Nothing
     Private extraImages As New List(Of ImageItem)
     Private activeImageItem As ImageItem = Nothing
 
-    ' Nieuw: huidige rechthoek voor de rug.
+    ' Huidige rechthoek voor de rug.
     Private currentSpineRect As RectangleF
 
-    ' Nieuw: zoom en pan.
+    ' Zoom en pan.
     Private zoomFactor As Single = 1.0F
     ''' <summary>
     ''' The zoom factor is kept between half size and four times size.
@@ -86,7 +86,7 @@ Partial Public Class Form1
     Private isPanning As Boolean = False
     Private panStartPos As Point
 
-    ' Nieuw: Algemene lijst voor objecten op de canvas.
+    ' Algemene lijst voor objecten op de canvas.
     Private coverItems As New List(Of CoverItem)
     Private activeItem As CoverItem = Nothing
 
@@ -99,7 +99,7 @@ Partial Public Class Form1
     Private currentDragTarget As DragTarget = DragTarget.None
     Private lastMousePos As PointF
 
-    ' Nieuw veld: huidige rechthoek voor de achterzijde.
+    ' Huidige rechthoek voor de achterzijde.
     Private currentBackRect As RectangleF
 
     ' Menu‑items voor laagbeheer

@@ -289,7 +289,6 @@ Public Class TextPropertiesForm
 
     ' When user hits "OK"
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
-        ' Read user-chosen UI values, maybe finalize the font:
         ' Build a new Font based on the font family & style
         Dim selectedFamilyName As String =
             If(cmbFontFamily.SelectedItem IsNot Nothing,
@@ -301,7 +300,6 @@ Public Class TextPropertiesForm
         If chkBold.Checked Then style = style Or FontStyle.Bold
         If chkItalic.Checked Then style = style Or FontStyle.Italic
 
-        ' Some default size. Let's keep it consistent with your main designer's usage:
         Dim finalFont As New Font(selectedFamilyName, 12, style)
         ' The result is always 12 points, whatever size the incoming SelectedFont had; only the
         ' family and the bold/italic flags carry over.
